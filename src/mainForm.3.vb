@@ -1,5 +1,4 @@
 Imports System
-Imports System.IO.Ports.SerialPort
 Imports System.IO.Ports
 Imports System.Runtime.InteropServices
 Imports System.Xml

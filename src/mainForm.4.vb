@@ -25,9 +25,9 @@ Partial Public Class mainForm
       '地址长度为5字节，是算计算机接口 地址先4字节，第4字节为 00：计算机侧接、01：表侧接口。
 
       If m_PXRMode = False Then
-        mFileName = String.Concat(mLanguages, "\\ParameterData.XML")
+        mFileName = Path.Combine(mLanguages, "ParameterData.XML")
       Else
-        mFileName = String.Concat(mLanguages, "\\ParameterData_PXR.XML")
+        mFileName = Path.Combine(mLanguages, "ParameterData_PXR.XML")
       End If
       If System.IO.File.Exists(mFileName) Then
         DsXml.ReadXml(mFileName, XmlReadMode.InferSchema)
@@ -252,7 +252,10 @@ Partial Public Class mainForm
                 'button属性なら、Button属性のCellを作る
                 Dim newCellBtn As New DataGridViewButtonCell
                 '位置調整は大変そうだけど表示はかっこいいよ
-                newCellBtn.FlatStyle = FlatStyle.Popup
+                ' Mono's button cell refuses Popup; it keeps its standard look there.
+                If Type.GetType("Mono.Runtime") Is Nothing Then
+                  newCellBtn.FlatStyle = FlatStyle.Popup
+                End If
                 'XMLデフォルトイメージへのLink番号を保持 g_btnXMLTb2
                 newCellBtn.Tag = row_attr(1)
                 ''Value列へButtonをセットする

@@ -417,7 +417,7 @@ Partial Public Class mainForm
         Try
             ' The help file path is relative, so it resolves against the process working
             ' directory.
-            System.Diagnostics.Process.Start("" & m_Language & "\\Help.mht")
+            System.Diagnostics.Process.Start(System.IO.Path.Combine(m_Language, "Help.mht"))
         Catch ex As Exception
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try

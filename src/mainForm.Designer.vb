@@ -473,7 +473,6 @@ Partial Class mainForm
         '
         'SerialPort1
         '
-        Me.SerialPort1.ReceivedBytesThreshold = 256
         '
         'ToolStripContainer1
         '

@@ -56,10 +56,10 @@ Namespace My
         End Sub
         Private Sub SetXMLFileName(ByVal mLanguages As String)
             Try
-                m_xmlMessagesFileName = "" & mLanguages & "\\Messages.XML"
+                m_xmlMessagesFileName = IO.Path.Combine(mLanguages, "Messages.XML")
 
-                m_xmlItemsFileName = "" & mLanguages & "\\Itemes.XML"
-                m_xmlComboboxFileName = "" & mLanguages & "\\ComboboxGroup.XML"
+                m_xmlItemsFileName = IO.Path.Combine(mLanguages, "Itemes.XML")
+                m_xmlComboboxFileName = IO.Path.Combine(mLanguages, "ComboboxGroup.XML")
             Catch ex As Exception
                 MessageOutPut(ex.Message, 3)
             End Try

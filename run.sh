@@ -1,0 +1,34 @@
+#!/bin/bash
+# Builds PXFLoader, the controller stand-in (stubs/) and the tests.
+#   bash run.sh test    runs the tests under Xvfb
+#   bash run.sh start   starts the controller stand-in on /dev/ttyUSB0 and the program on it
+set -e
+cd "$(dirname "$0")"
+root=$PWD
+dotnet build tests/PXFLoader.Tests/PXFLoader.Tests.vbproj -nologo -v q
+dotnet build stubs/ControllerStub/ControllerStub.vbproj -nologo -v q -o stubs/bin
+gcc -shared -fPIC -o stubs/ptyfix.so stubs/ptyfix.c -ldl
+# Printing goes to CUPS's PDF printer (PDF files in ~/PDF), the default printer here.
+pgrep -x cupsd >/dev/null || cupsd
+for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done
+lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+lpadmin -d PDF
+export MONO_IOMAP=all LD_PRELOAD=$root/stubs/ptyfix.so
+case "$1" in
+test)
+    cd tests/PXFLoader.Tests/bin/Debug/net48
+    xvfb-run -a -s "-screen 0 1280x1024x24" mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe \
+        PXFLoader.Tests.dll -noshadow -noappdomain -parallel none | tee "$root/tests/last-run.txt"
+    status=${PIPESTATUS[0]}
+    grep -o "Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*" "$root/tests/last-run.txt" |
+        awk -F'[:,] *' '{print $2 - $4 - $6 " passed, " $4 + $6 " failed"}'
+    exit $status ;;
+start)
+    mono stubs/bin/ControllerStub.exe --link /dev/ttyUSB0 --stations 1,2 &
+    stub=$!
+    trap 'kill $stub' EXIT
+    cd src/bin/Debug/net48
+    if [ -n "$DISPLAY" ]; then mono PXFLoader.exe; else xvfb-run -a -s "-screen 0 1280x1024x24" mono PXFLoader.exe; fi ;;
+*)
+    echo "usage: bash run.sh test|start" >&2; exit 2 ;;
+esac
