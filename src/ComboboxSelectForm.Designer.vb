@@ -65,7 +65,7 @@ Partial Class ComboboxSelectForm
         Me.MinimumSize = New System.Drawing.Size(240, 200)
         Me.Name = "ComboboxSelectForm"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.ResumeLayout(False)
 
     End Sub

@@ -17,25 +17,15 @@ Partial Class HelpForm
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.PictureBoxIcon = New System.Windows.Forms.PictureBox
         Me.LabelName = New System.Windows.Forms.Label
         Me.LabelVersion = New System.Windows.Forms.Label
         Me.ButtonOK = New System.Windows.Forms.Button
-        CType(Me.PictureBoxIcon, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
-        '
-        'PictureBoxIcon
-        '
-        Me.PictureBoxIcon.Location = New System.Drawing.Point(20, 20)
-        Me.PictureBoxIcon.Name = "PictureBoxIcon"
-        Me.PictureBoxIcon.Size = New System.Drawing.Size(32, 32)
-        Me.PictureBoxIcon.TabIndex = 0
-        Me.PictureBoxIcon.TabStop = False
         '
         'LabelName
         '
         Me.LabelName.AutoSize = True
-        Me.LabelName.Location = New System.Drawing.Point(68, 22)
+        Me.LabelName.Location = New System.Drawing.Point(24, 22)
         Me.LabelName.Name = "LabelName"
         Me.LabelName.Size = New System.Drawing.Size(200, 12)
         Me.LabelName.TabIndex = 1
@@ -43,7 +33,7 @@ Partial Class HelpForm
         'LabelVersion
         '
         Me.LabelVersion.AutoSize = True
-        Me.LabelVersion.Location = New System.Drawing.Point(68, 46)
+        Me.LabelVersion.Location = New System.Drawing.Point(24, 46)
         Me.LabelVersion.Name = "LabelVersion"
         Me.LabelVersion.Size = New System.Drawing.Size(200, 12)
         Me.LabelVersion.TabIndex = 2
@@ -63,7 +53,6 @@ Partial Class HelpForm
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.ButtonOK
         Me.ClientSize = New System.Drawing.Size(350, 124)
-        Me.Controls.Add(Me.PictureBoxIcon)
         Me.Controls.Add(Me.LabelName)
         Me.Controls.Add(Me.LabelVersion)
         Me.Controls.Add(Me.ButtonOK)
@@ -72,13 +61,11 @@ Partial Class HelpForm
         Me.MinimizeBox = False
         Me.Name = "HelpForm"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        CType(Me.PictureBoxIcon, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents PictureBoxIcon As System.Windows.Forms.PictureBox
     Friend WithEvents LabelName As System.Windows.Forms.Label
     Friend WithEvents LabelVersion As System.Windows.Forms.Label
     Friend WithEvents ButtonOK As System.Windows.Forms.Button

@@ -8,13 +8,12 @@ Public Class HelpForm
         Me.Font = m_newFont
         Me.Icon = My.Resources.PXFLoader
         Me.Text = GetXMLItem("HelpToolStripMenuItem2", StrToolTip)
-        PictureBoxIcon.Image = My.Resources.PXFLoader.ToBitmap
         ' The version is shown as the main window's title shows it: the file version less its
         ' last two characters.
         Dim FVI As FileVersionInfo = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
         Dim Ver As String = FVI.FileVersion
         LabelName.Text = GetXMLMessage("FormTitle")
-        LabelVersion.Text = FVI.ProductName & "  Ver:" & Ver.Substring(0, Ver.Length - 2)
+        LabelVersion.Text = "Ver:" & Ver.Substring(0, Ver.Length - 2)
         ButtonOK.Text = GetXMLItem("DialogOK", StrToolTip)
     End Sub
 End Class

@@ -88,7 +88,7 @@ Partial Class ModeOptionForm
         Me.MinimizeBox = False
         Me.Name = "ModeOptionForm"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.GroupBoxAccess.ResumeLayout(False)
         Me.ResumeLayout(False)
 

@@ -44,6 +44,7 @@ Public Class ModeOptionForm
         End If
         m_AccessMode = mode
         My.Settings.AccessMode = CInt(mode)
+        My.Settings.Save()
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

@@ -81,7 +81,7 @@ Partial Class MultiStation
         Me.MinimumSize = New System.Drawing.Size(320, 240)
         Me.Name = "MultiStation"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.ResumeLayout(False)
 
     End Sub

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Report button and Report > Report Out: print preview of the parameter list (abbreviation,
 ''' name, value, unit, range) headed by the time and the PILC and SerNo texts, in the print font
-''' m_prtNewFont. The preview's print button prints it.
+''' m_prtNewFont, one page at a time; Print sends it to the printer chosen in the print dialog.
 ''' </summary>
 Public Class Report
 
@@ -11,6 +11,8 @@ Public Class Report
     ' Next grid row to print; BeginPrint resets it, since the preview and each print run the
     ' document from the start.
     Private m_row As Integer
+    ' Pages of the last run of the document, counted by PrintPage.
+    Private m_pageCount As Integer
 
     ' Share of the page width for each column, in the order of m_columnNames.
     Private ReadOnly m_columnNames() As String = {"AbbrName", "Name", "Value", "Unit", "Range"}
@@ -27,10 +29,39 @@ Public Class Report
         Dim StrToolTip As String = ""
         Me.Icon = My.Resources.PXFLoader
         Me.Text = GetXMLItem("Report", StrToolTip)
+        ToolStripButtonPrint.Text = GetXMLItem("ReportPrint", StrToolTip)
+        ToolStripButtonClose.Text = GetXMLItem("DialogClose", StrToolTip)
+    End Sub
+
+    Private Sub ToolStripButtonPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonPrint.Click
+        If PrintDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            PrintDocument1.Print()
+        End If
+    End Sub
+
+    Private Sub ToolStripButtonPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonPrev.Click
+        If PrintPreviewControl1.StartPage > 0 Then
+            PrintPreviewControl1.StartPage -= 1
+        End If
+    End Sub
+
+    Private Sub ToolStripButtonNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonNext.Click
+        If PrintPreviewControl1.StartPage < m_pageCount - 1 Then
+            PrintPreviewControl1.StartPage += 1
+        End If
+    End Sub
+
+    Private Sub ToolStripButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonClose.Click
+        Me.Close()
     End Sub
 
     Private Sub PrintDocument1_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
         m_row = 0
+        m_pageCount = 0
+    End Sub
+
+    Private Sub ShowPageNumber(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintDocument1.EndPrint, PrintPreviewControl1.StartPageChanged
+        ToolStripLabelPage.Text = (PrintPreviewControl1.StartPage + 1).ToString & " / " & m_pageCount.ToString
     End Sub
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
@@ -40,6 +71,7 @@ Public Class Report
         Dim y As Single = area.Top
         Dim i As Integer
 
+        m_pageCount += 1
         ' The first page starts with the time and the controller's PILC and serial number.
         If m_row = 0 Then
             g.DrawString(Format(Now, "yyyy/MM/d HH:mm:ss"), m_prtNewFont, Brushes.Black, area.Left, y)

@@ -70,7 +70,7 @@ Partial Class StationSelect
         Me.MinimizeBox = False
         Me.Name = "StationSelect"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.ResumeLayout(False)
         Me.PerformLayout()
 

@@ -137,7 +137,7 @@ Partial Class UserOptionsForm
         Me.MinimizeBox = False
         Me.Name = "UserOptionsForm"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.ResumeLayout(False)
         Me.PerformLayout()
 

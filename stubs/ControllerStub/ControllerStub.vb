@@ -167,7 +167,8 @@ Module ControllerStub
             Sub()
                 Mono.Unix.UnixSignal.WaitAny({New Mono.Unix.UnixSignal(Mono.Unix.Native.Signum.SIGTERM), New Mono.Unix.UnixSignal(Mono.Unix.Native.Signum.SIGINT)})
                 Dump()
-                If LinkName <> "" Then unlink(LinkName)
+                ' The link is removed only while it still names this stub's pty.
+                If LinkName <> "" AndAlso New Mono.Unix.UnixSymbolicLinkInfo(LinkName).ContentsPath = slaveName Then unlink(LinkName)
                 Environment.Exit(0)
             End Sub) With {.IsBackground = True}
         waiter.Start()
