@@ -1,8 +1,19 @@
+Imports System.Reflection
+
 ''' <summary>
-''' The parameter grid of mainForm. The form sets it up and attaches its handlers itself.
+''' The parameter grid of mainForm. The form sets it up and attaches its handlers itself. Under
+''' Mono the grid also keeps what the form's handlers read from the grid of .NET Framework: the
+''' row font, and the dirty state of the current cell, which Mono never sets.
 ''' </summary>
 Public Class DataGridViewEx
     Inherits DataGridView
+
+    Private Shared ReadOnly m_Mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private Shared ReadOnly m_DirtyField As FieldInfo = GetType(DataGridView).GetField("isCurrentCellDirty", BindingFlags.NonPublic Or BindingFlags.Instance)
+    ''' <summary>The current cell was changed since its edit began.</summary>
+    Private m_Dirty As Boolean
+    ''' <summary>The next CellValidating is the one of a dirty cell.</summary>
+    Private m_ValidateDirty As Boolean
 
     ''' <summary>
     ''' New rows take the grid's font into their style: Mono leaves a row's inherited style
@@ -12,4 +23,70 @@ Public Class DataGridViewEx
         MyBase.OnFontChanged(e)
         RowTemplate.DefaultCellStyle.Font = Font
     End Sub
+
+    ''' <summary>Marks the current cell changed and raises CurrentCellDirtyStateChanged.</summary>
+    Private Sub MarkDirty()
+        If Not m_Mono OrElse m_Dirty Then Return
+        m_Dirty = True
+        m_DirtyField.SetValue(Me, True)
+        OnCurrentCellDirtyStateChanged(EventArgs.Empty)
+        m_DirtyField.SetValue(Me, False)
+    End Sub
+
+    Protected Overrides Sub OnEditingControlShowing(ByVal e As DataGridViewEditingControlShowingEventArgs)
+        MyBase.OnEditingControlShowing(e)
+        m_Dirty = False
+        RemoveHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
+        AddHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
+    End Sub
+
+    Private Sub EditingControl_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        If IsCurrentCellInEditMode Then MarkDirty()
+    End Sub
+
+    ''' <summary>A check box changes on a click, without an editing control.</summary>
+    Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf Rows(e.RowIndex).Cells(e.ColumnIndex) Is DataGridViewCheckBoxCell Then
+            MarkDirty()
+        End If
+        MyBase.OnCellContentClick(e)
+    End Sub
+
+    Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
+        m_Dirty = False
+        MyBase.OnCellEndEdit(e)
+    End Sub
+
+    ''' <summary>
+    ''' Handlers see the cell dirty only in the validation of a changed cell; one started inside
+    ''' it, by a handler's own EndEdit, sees the cell already clean.
+    ''' </summary>
+    Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
+        If Not m_Mono Then
+            MyBase.OnCellValidating(e)
+            Return
+        End If
+        m_DirtyField.SetValue(Me, m_ValidateDirty)
+        m_ValidateDirty = False
+        MyBase.OnCellValidating(e)
+        m_DirtyField.SetValue(Me, False)
+    End Sub
+
+    ''' <summary>
+    ''' Mono commits an edited cell before the handlers could refuse it. A changed cell is
+    ''' validated here first, before the current cell moves; a refused one stays current.
+    ''' </summary>
+    Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        If m_Mono AndAlso m_Dirty AndAlso IsCurrentCellInEditMode AndAlso _
+           (columnIndex <> CurrentCellAddress.X OrElse rowIndex <> CurrentCellAddress.Y) Then
+            Dim e As DataGridViewCellValidatingEventArgs = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), _
+                BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, _
+                New Object() {CurrentCellAddress.X, CurrentCellAddress.Y, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs)
+            m_ValidateDirty = True
+            OnCellValidating(e)
+            m_Dirty = False
+            If e.Cancel Then Return False
+        End If
+        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+    End Function
 End Class

@@ -66,7 +66,10 @@ Public Class Report
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim g As Graphics = e.Graphics
-        Dim area As Rectangle = e.MarginBounds
+        ' Drawn in points: Mono's printer graphics place text in points whatever the page unit, so
+        ' lines and text only agree in that unit. The margins come in hundredths of an inch.
+        g.PageUnit = GraphicsUnit.Point
+        Dim area As New RectangleF(e.MarginBounds.Left * 0.72!, e.MarginBounds.Top * 0.72!, e.MarginBounds.Width * 0.72!, e.MarginBounds.Height * 0.72!)
         Dim lineH As Single = m_prtNewFont.GetHeight(g)
         Dim y As Single = area.Top
         Dim i As Integer
@@ -87,7 +90,7 @@ Public Class Report
         For i = 0 To m_columnNames.Length - 1
             texts(i) = m_grid.Columns(m_columnNames(i)).HeaderText
         Next
-        DrawLine(g, area, y, lineH, texts)
+        DrawRow(g, area, y, lineH, texts)
         y += lineH
         g.DrawLine(Pens.Black, area.Left, y, area.Right, y)
         y += lineH / 4
@@ -96,7 +99,7 @@ Public Class Report
             For i = 0 To m_columnNames.Length - 1
                 texts(i) = ChgDBItemToString(m_grid.Rows(m_row).Cells(m_columnNames(i)).Value)
             Next
-            DrawLine(g, area, y, lineH, texts)
+            DrawRow(g, area, y, lineH, texts)
             y += lineH
             m_row += 1
         Loop
@@ -104,7 +107,7 @@ Public Class Report
         e.HasMorePages = (m_row < m_grid.Rows.Count)
     End Sub
 
-    Private Sub DrawLine(ByVal g As Graphics, ByVal area As Rectangle, ByVal y As Single, ByVal lineH As Single, ByVal texts() As String)
+    Private Sub DrawRow(ByVal g As Graphics, ByVal area As RectangleF, ByVal y As Single, ByVal lineH As Single, ByVal texts() As String)
         Dim x As Single = area.Left
         Dim w As Single
         Using sf As New StringFormat(StringFormatFlags.NoWrap)

@@ -26,6 +26,31 @@ Public Class OfflineJobTests
         Throw New ArgumentException(abbr)
     End Function
 
+    Private Function PC(abbr As String) As Long
+        Return Others.m_dataTable.Rows(Row(abbr))("PCValue")
+    End Function
+
+    ''' <summary>Types text into a row's Value cell and leaves the cell, as a user does.</summary>
+    Private Sub EditValue(abbr As String, text As String)
+        Dim r = Row(abbr)
+        Grid.CurrentCell = Grid("Value", r)
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = text
+        Grid.CurrentCell = Grid("Value", If(r = 0, 1, 0))
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub NumericValueIsConvertedAndRangeChecked()
+        EditValue("SV", "123.44")
+        Assert.Equal("123.4", Grid("Value", Row("SV")).Value)
+        Assert.Equal(1234L, PC("SV"))
+        AnswerAll(DialogResult.OK)
+        EditValue("SV", "500")
+        Assert.Equal(1234L, PC("SV"))
+        Assert.Contains(Msg("errorInput3"), Seen.Last())
+    End Sub
+
     <Fact>
     Public Sub SaveWritesAFileThatLoadsBack()
         Dim file = Path.Combine(Path.GetTempPath(), "pxfloader-test.pxf")
