@@ -38,6 +38,11 @@ Public Class DataGridViewEx
         m_Dirty = False
         RemoveHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
         AddHandler e.Control.TextChanged, AddressOf EditingControl_TextChanged
+        Dim combo As ComboBox = TryCast(e.Control, ComboBox)
+        If combo IsNot Nothing Then
+            RemoveHandler combo.SelectedIndexChanged, AddressOf EditingControl_TextChanged
+            AddHandler combo.SelectedIndexChanged, AddressOf EditingControl_TextChanged
+        End If
     End Sub
 
     Private Sub EditingControl_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -46,10 +51,16 @@ Public Class DataGridViewEx
 
     ''' <summary>A check box changes on a click, without an editing control.</summary>
     Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
+        MyBase.OnCellContentClick(e)
         If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf Rows(e.RowIndex).Cells(e.ColumnIndex) Is DataGridViewCheckBoxCell Then
             MarkDirty()
         End If
-        MyBase.OnCellContentClick(e)
+    End Sub
+
+    ''' <summary>A committed or ended edit leaves the cell clean.</summary>
+    Protected Overrides Sub OnCellValidated(ByVal e As DataGridViewCellEventArgs)
+        m_Dirty = False
+        MyBase.OnCellValidated(e)
     End Sub
 
     Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)

@@ -35,6 +35,9 @@ Public Class Report
 
     Private Sub ToolStripButtonPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonPrint.Click
         If PrintDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            ' Under Mono the preview leaves its own controller on the document; without this the
+            ' pages would only be drawn again for the preview.
+            PrintDocument1.PrintController = New System.Drawing.Printing.StandardPrintController
             PrintDocument1.Print()
         End If
     End Sub
@@ -66,11 +69,16 @@ Public Class Report
 
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim g As Graphics = e.Graphics
-        ' Drawn in points: Mono's printer graphics place text in points whatever the page unit, so
-        ' lines and text only agree in that unit. The margins come in hundredths of an inch.
-        g.PageUnit = GraphicsUnit.Point
-        Dim area As New RectangleF(e.MarginBounds.Left * 0.72!, e.MarginBounds.Top * 0.72!, e.MarginBounds.Width * 0.72!, e.MarginBounds.Height * 0.72!)
+        Dim area As RectangleF = e.MarginBounds
         Dim lineH As Single = m_prtNewFont.GetHeight(g)
+        If Not PrintDocument1.PrintController.IsPreview Then
+            ' On paper, drawn in points: Mono's printer places and sizes text in points whatever the
+            ' page unit, so lines and text only agree in that unit, and the line height is measured
+            ' as drawn. The margins come in hundredths of an inch.
+            g.PageUnit = GraphicsUnit.Point
+            area = New RectangleF(area.Left * 0.72!, area.Top * 0.72!, area.Width * 0.72!, area.Height * 0.72!)
+            lineH = g.MeasureString("Ag", m_prtNewFont).Height
+        End If
         Dim y As Single = area.Top
         Dim i As Integer
 

@@ -129,3 +129,16 @@ Public Module Dialogs
         Return True
     End Function
 End Module
+
+Public Module GridData
+    Public Function RowOf(abbr As String) As Integer
+        For i = 0 To PXFLoader.Others.m_dataTable.Rows.Count - 1
+            If PXFLoader.Others.m_dataTable.Rows(i)("AbbrName").ToString = abbr Then Return i
+        Next
+        Throw New ArgumentException(abbr)
+    End Function
+
+    Public Function PC(abbr As String) As Long
+        Return PXFLoader.Others.m_dataTable.Rows(RowOf(abbr))("PCValue")
+    End Function
+End Module
