@@ -44,7 +44,6 @@ Public Class ModeOptionForm
         End If
         m_AccessMode = mode
         My.Settings.AccessMode = CInt(mode)
-        My.Settings.Save()
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

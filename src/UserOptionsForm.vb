@@ -62,7 +62,6 @@ Public Class UserOptionsForm
         End If
         My.Settings.Font = m_selFont
         My.Settings.prtFont = m_selPrtFont
-        My.Settings.Save()
         MsgBox(GetXMLMessage("UserOptionsNextStart"), MsgBoxStyle.Information, Me.Text)
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

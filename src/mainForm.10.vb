@@ -183,9 +183,10 @@ Partial Public Class mainForm
 
 
             ' Below the start address the bar is left as it is. Needs m_maxAdress above
-            ' m_sendminAdress. For example, with min 100 and max 300, step 200 gives 50.
+            ' m_sendminAdress. For example, with min 100 and max 300, step 200 gives 50. The last
+            ' block passes m_maxAdress + 1, which counts as m_maxAdress (100).
             If iCount >= m_sendminAdress Then
-                ToolStripProgressBar1.Value = ((iCount - m_sendminAdress) / (m_maxAdress - m_sendminAdress)) * 100
+                ToolStripProgressBar1.Value = ((Math.Min(iCount, m_maxAdress) - m_sendminAdress) / (m_maxAdress - m_sendminAdress)) * 100
             End If
             My.Application.DoEvents()
 

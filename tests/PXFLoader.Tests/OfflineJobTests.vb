@@ -201,7 +201,10 @@ Public Class ExitTests
         AnswerAll(DialogResult.Yes)
         frm.ExitToolStripMenuItem.PerformClick()
         Assert.True(frm.IsDisposed)
+        ' The next start reads the saved file.
+        PXFLoader.My.MySettings.Default.Reload()
         Assert.Equal(19200, PXFLoader.My.MySettings.Default.Baudrate)
+        Assert.NotNull(PXFLoader.My.MySettings.Default.Font)
         frm = OpenMain(1)
         Try
             Assert.True(frm.ToolStripMenuItemBR19200.Checked)
