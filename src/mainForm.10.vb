@@ -620,7 +620,6 @@ Partial Public Class mainForm
         strHead = GetXMLMessage(CStr("XModeRadioButton1")) '"Head"
         sFront = GetXMLMessage(CStr("XModeRadioButton2")) '"Front"
         strPass = InputBox(GetXMLMessage(CStr("OptionInputPassword")), GetXMLMessage(CStr("OptionPasswordTitle")))
-        If strPass Is Environ(255) Then Exit Sub
         ' The password is checked before any connection is made, so a wrong or empty entry never
         ' touches the port.
         If (strPass.Equals("")) Then

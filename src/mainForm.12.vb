@@ -266,11 +266,6 @@ Partial Public Class mainForm
 
     Private Sub ModeOptionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemModeOption.Click
         Dim strPassword As String = InputBox(GetXMLMessage("OptionInputPassword"), GetXMLMessage("OptionPasswordTitle"))
-        If strPassword Is Environ(255) Then
-            '取消点击，不做任何操作
-            Return
-        End If
-
         If strPassword.Equals("") Then
             MessageOutPut(GetXMLMessage("PasswordIsEmptyOrCanceled"), 3)
             Return

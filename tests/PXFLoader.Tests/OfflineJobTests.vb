@@ -89,6 +89,8 @@ Public Class OfflineJobTests
         Assert.Equal({"SV"}, VisibleRows())
         m_form.ToolStripMenuItemErrorList.PerformClick()
         Assert.Empty(VisibleRows())
+        m_form.ToolStripMenuItemUAndEList.PerformClick()
+        Assert.Equal({"SV"}, VisibleRows())
         m_form.ToolStripButtonUpdateList.PerformClick()
         Assert.Equal({"SV"}, VisibleRows())
         Assert.Equal("1", m_form.StatusStripUpdate.Text.Trim())
@@ -155,6 +157,31 @@ Public Class OfflineJobTests
         Load(file)
         Assert.Contains(Msg("loadErrorMessage1"), Seen.Last())
         Assert.Equal(2222L, PC("SV"))
+    End Sub
+
+    <Fact>
+    Public Sub SaveIsRefusedForErrorRowsAndOutputsOldFirmwareLacks()
+        Dim file = Path.Combine(Path.GetTempPath(), "pxfloader-refused.pxf")
+        EditValue("A1tP", CStr(CType(Grid("Value", RowOf("A1tP")), DataGridViewComboBoxCell).Items(5)))
+        AnswerAll(DialogResult.Yes)
+        AnswerAll(DialogResult.OK)
+        m_form.SaveToolStripMenuItem.PerformClick()
+        Assert.False(IO.File.Exists(file))
+        Assert.Contains(Msg("errorInput4"), Seen.Last())
+        Assert.Contains("A1-H", Seen.Last())
+        EditValue("A1tP", CStr(CType(Grid("Value", RowOf("A1tP")), DataGridViewComboBoxCell).Items(1)))
+        Others.m_dataTable.Rows(RowOf("do1t"))("PCValue") = 110
+        Others.VerToolStripStatusLabel = "F09 "
+        Try
+            AnswerAll(DialogResult.Yes)
+            AnswerAll(DialogResult.OK)
+            m_form.SaveToolStripMenuItem.PerformClick()
+        Finally
+            Others.VerToolStripStatusLabel = ""
+        End Try
+        Assert.False(IO.File.Exists(file))
+        Assert.Contains(Msg("f9Message1"), Seen.Last())
+        Assert.Contains("do1t", Seen.Last())
     End Sub
 
     <Fact>

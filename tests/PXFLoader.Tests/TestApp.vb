@@ -8,6 +8,7 @@ Public Module TestApp
     Private m_started As Boolean
     Private ReadOnly m_dialogs As New Queue(Of Func(Of Form, Boolean))
     Private WithEvents m_timer As Timer
+    Private m_tries As Integer
     ''' <summary>Texts of the boxes answered so far.</summary>
     Public ReadOnly Seen As New List(Of String)
 
@@ -96,10 +97,16 @@ Public Module TestApp
         Dim box = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
         If box Is Nothing Then Return
         ' A box nobody asked for is closed too, so that a test fails instead of hanging.
-        If m_dialogs.Count = 0 Then
+        If m_dialogs.Count = 0 OrElse m_tries > 50 Then
+            ' A handler that cannot answer this box within 5 seconds is dropped.
+            If m_dialogs.Count > 0 Then m_dialogs.Dequeue()
             Press(box, DialogResult.Cancel)
+            m_tries = 0
         ElseIf m_dialogs.Peek()(box) Then
             m_dialogs.Dequeue()
+            m_tries = 0
+        Else
+            m_tries += 1
         End If
     End Sub
 
