@@ -158,6 +158,9 @@ Public Class TransferJobTests
         Assert.Equal({Row("SV")}, marked)
         Assert.Equal("1000", grid("Name", Row("SV")).ToolTipText)
         Assert.Equal(CType(Field(m_form, "m_BKColor"), Drawing.Color())(1), grid("Name", Row("SV")).Style.BackColor)
+        ' Compare > Compare List shows the marked rows alone.
+        m_form.ToolStripMenuItemCList.PerformClick()
+        Assert.Equal({Row("SV")}, Enumerable.Range(0, grid.RowCount).Where(Function(i) grid.Rows(i).Visible).ToList)
     End Sub
 
     <Fact>
