@@ -16,9 +16,13 @@ Public Class DataGridViewEx
     Private m_ValidateDirty As Boolean
 
     ''' <summary>
-    ''' New rows take the grid's font into their style: Mono leaves a row's inherited style
-    ''' without a font otherwise, and RowPostPaint draws the row numbers with it.
+    ''' New rows take the grid's font and text colour into their style: Mono leaves a row's
+    ''' inherited style without them otherwise, and RowPostPaint draws the row numbers with it.
     ''' </summary>
+    Public Sub New()
+        RowTemplate.DefaultCellStyle.ForeColor = DefaultCellStyle.ForeColor
+    End Sub
+
     Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
         MyBase.OnFontChanged(e)
         RowTemplate.DefaultCellStyle.Font = Font
