@@ -247,12 +247,13 @@ End Class
 ''' <summary>Issue 2: PXR offline, and the refused second copy.</summary>
 Public Class PxrStartTests
     <Fact>
-    Public Sub PxrOfflineOpensWithPxrDataAndSavesPxfr()
+    Public Sub PxrOfflineOpensWithPxrDataAndItsTree()
         Dim frm = OpenMain(0)
         Try
             Assert.True(Others.m_PXRMode)
             Assert.Equal(Others.m_dataTable.Rows.Count, frm.DataGridView1.RowCount)
             Assert.False(frm.PXGToolStripMenuItem.Enabled)
+            Assert.True(CType(Field(frm, "m_groupTreeView"), TreeView).Nodes.Count > 0)
             Assert.Contains("DispName", Others.m_dataTable.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
         Finally
             CloseMain(frm)
