@@ -33,14 +33,6 @@ Public Class DialogJobTests
                End Function)
     End Sub
 
-    ''' <summary>Answers an InputBox: types the text and presses OK.</summary>
-    Private Shared Sub AnswerInput(text As String)
-        Answer(Function(f)
-                   f.Controls.OfType(Of TextBox)().First().Text = text
-                   Return Press(f, DialogResult.OK)
-               End Function)
-    End Sub
-
     Private Shared Sub Reopen(ByRef frm As mainForm)
         CloseMain(frm)
         PXFLoader.My.MySettings.Default.Reload()
@@ -143,15 +135,6 @@ Public Class DialogJobTests
         Next
         AllControls(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
         Return True
-    End Function
-
-    Private Shared Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
-        For Each c As Control In parent.Controls
-            Yield c
-            For Each d In AllControls(c)
-                Yield d
-            Next
-        Next
     End Function
 
     <Fact>

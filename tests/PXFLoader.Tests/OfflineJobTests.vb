@@ -33,19 +33,8 @@ Public Class OfflineJobTests
         Return Enumerable.Range(0, Grid.RowCount).Where(Function(i) Grid.Rows(i).Visible).Select(Function(i) CStr(Grid("AbbrName", i).Value)).ToList()
     End Function
 
-    ''' <summary>Types text into a row's Value cell (a combo's item text) and leaves the cell.</summary>
     Private Sub EditValue(abbr As String, text As String)
-        Dim r = RowOf(abbr)
-        Grid.Rows(r).Visible = True
-        Grid.CurrentCell = Grid("Value", r)
-        Grid.BeginEdit(True)
-        If TypeOf Grid.EditingControl Is ComboBox Then
-            CType(Grid.EditingControl, ComboBox).SelectedItem = text
-        Else
-            Grid.EditingControl.Text = text
-        End If
-        Grid.CurrentCell = Grid("AbbrName", r)
-        Application.DoEvents()
+        GridData.EditValue(Grid, abbr, text)
     End Sub
 
     Private Sub Save(file As String)

@@ -117,7 +117,7 @@ Public Module TestApp
 End Module
 
 Public Module Dialogs
-    Private Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+    Public Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
             Yield c
             For Each d In AllControls(c)
@@ -125,6 +125,16 @@ Public Module Dialogs
             Next
         Next
     End Function
+
+    ''' <summary>Answers the next InputBox: types the text and presses OK.</summary>
+    Public Sub AnswerInput(text As String)
+        Answer(Function(f)
+                   Dim box = f.Controls.OfType(Of TextBox)().FirstOrDefault
+                   If box Is Nothing Then Return False
+                   box.Text = text
+                   Return Press(f, DialogResult.OK)
+               End Function)
+    End Sub
 
     ''' <summary>Answers a file dialog: types the file name and presses its Open or Save button.</summary>
     Public Function ChooseFile(f As Form, fileName As String) As Boolean
@@ -144,6 +154,21 @@ Public Module GridData
         Next
         Throw New ArgumentException(abbr)
     End Function
+
+    ''' <summary>Types text into a row's Value cell (a combo's item text) and leaves the cell, as a user does.</summary>
+    Public Sub EditValue(grid As DataGridView, abbr As String, text As String)
+        Dim r = RowOf(abbr)
+        grid.Rows(r).Visible = True
+        grid.CurrentCell = grid("Value", r)
+        grid.BeginEdit(True)
+        If TypeOf grid.EditingControl Is ComboBox Then
+            CType(grid.EditingControl, ComboBox).SelectedItem = text
+        Else
+            grid.EditingControl.Text = text
+        End If
+        grid.CurrentCell = grid("AbbrName", r)
+        Application.DoEvents()
+    End Sub
 
     Public Function PC(abbr As String) As Long
         Return PXFLoader.Others.m_dataTable.Rows(RowOf(abbr))("PCValue")

@@ -80,31 +80,9 @@ Public Class TransferJobTests
         Return diff
     End Function
 
-    Private Function Row(abbr As String) As Integer
-        For i = 0 To Others.m_dataTable.Rows.Count - 1
-            If Others.m_dataTable.Rows(i)("AbbrName").ToString = abbr Then Return i
-        Next
-        Throw New ArgumentException(abbr)
-    End Function
-
-    ''' <summary>Types text into a row's Value cell and leaves the cell, as a user does.</summary>
     Private Sub EditValue(abbr As String, text As String)
-        Dim grid = m_form.DataGridView1
-        Dim r = Row(abbr)
-        grid.CurrentCell = grid("Value", r)
-        grid.BeginEdit(True)
-        grid.EditingControl.Text = text
-        grid.CurrentCell = grid("Value", If(r = 0, 1, 0))
-        Application.DoEvents()
+        GridData.EditValue(m_form.DataGridView1, abbr, text)
     End Sub
-
-    ''' <summary>Answers an InputBox: types the text and presses OK.</summary>
-    Private Shared Function TypeInto(f As Form, text As String) As Boolean
-        Dim box = f.Controls.OfType(Of TextBox)().FirstOrDefault
-        If box Is Nothing Then Return False
-        box.Text = text
-        Return Press(f, DialogResult.OK)
-    End Function
 
     ''' <summary>Clicks an item and asserts that the boxes it showed were exactly the given messages (by name) and the port is closed.</summary>
     Private Sub Run(item As ToolStripItem, ParamArray messages() As String)
@@ -125,7 +103,7 @@ Public Class TransferJobTests
         AnswerAll(DialogResult.Yes)
         AnswerAll(DialogResult.OK)
         Run(m_form.UpLoadToolStripMenuItem, "UpLoadConfirmMessage", "uploadMessage")
-        Assert.Equal(1000L, Others.m_dataTable.Rows(Row("SV"))("PCValue"))
+        Assert.Equal(1000L, Others.m_dataTable.Rows(RowOf("SV"))("PCValue"))
         Assert.Empty(Differences())
         Assert.Equal("LOT-STUB-0001".PadRight(20), m_form.PILCToolStripStatusLabel.Text)
         Assert.Equal("STUB000001", m_form.SerNoToolStripStatusLabel.Text)
@@ -155,12 +133,12 @@ Public Class TransferJobTests
         Run(m_form.ToolStripMenuItemComparePXF, "CompareConfirmMessage", "compareMessage")
         Dim grid = m_form.DataGridView1
         Dim marked = Enumerable.Range(0, grid.RowCount).Where(Function(i) grid("Name", i).ToolTipText <> "").ToList
-        Assert.Equal({Row("SV")}, marked)
-        Assert.Equal("1000", grid("Name", Row("SV")).ToolTipText)
-        Assert.Equal(CType(Field(m_form, "m_BKColor"), Drawing.Color())(1), grid("Name", Row("SV")).Style.BackColor)
+        Assert.Equal({RowOf("SV")}, marked)
+        Assert.Equal("1000", grid("Name", RowOf("SV")).ToolTipText)
+        Assert.Equal(CType(Field(m_form, "m_BKColor"), Drawing.Color())(1), grid("Name", RowOf("SV")).Style.BackColor)
         ' Compare > Compare List shows the marked rows alone.
         m_form.ToolStripMenuItemCList.PerformClick()
-        Assert.Equal({Row("SV")}, Enumerable.Range(0, grid.RowCount).Where(Function(i) grid.Rows(i).Visible).ToList)
+        Assert.Equal({RowOf("SV")}, Enumerable.Range(0, grid.RowCount).Where(Function(i) grid.Rows(i).Visible).ToList)
     End Sub
 
     <Fact>
@@ -170,7 +148,7 @@ Public Class TransferJobTests
             Application.DoEvents()
         Next
         Assert.True(Others.m_PXRMode)
-        Assert.True(Row("CtRL") >= 0)
+        Assert.True(RowOf("CtRL") >= 0)
         Assert.Empty(Differences())
         Assert.Equal("STUB000001", m_form.SerNoToolStripStatusLabel.Text)
         Assert.True(Seen.Count = 0, "boxes: " & String.Join(" | ", Seen))
@@ -179,7 +157,7 @@ Public Class TransferJobTests
     <Fact>
     Public Sub SwitchModeSwitchesTheStationAndTheNextUploadSeesIt()
         Open(1)
-        Answer(Function(f) TypeInto(f, "PASSWORD_PLACEHOLDER"))
+        AnswerInput("PASSWORD_PLACEHOLDER")
         AnswerAll(DialogResult.Yes)
         AnswerAll(DialogResult.OK)
         Run(m_form.ToolStripMenuItemMode, "", "PXFModeMismatch2", "PXModeSwitchOK")
