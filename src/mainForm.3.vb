@@ -413,8 +413,8 @@ Partial Public Class mainForm
                         Return SndData
                     Else
                         ' Set only when the station's flag was switched. The Finally block then
-                        ' calls SetPXRFlag again with this value.
-                        bkPXRFlag = m_PXRMode
+                        ' puts the station's own flag back with this value.
+                        bkPXRFlag = bufPXRFlag
                     End If
                 End If
             End If

@@ -186,6 +186,11 @@ Public Class TransferJobTests
         Run(m_form.UpLoadToolStripMenuItem, "UpLoadConfirmMessage", "uploadMessage")
         Assert.Contains("write 49251 x1 =00 00", Log())
         Assert.Equal(1, Registers()(49251))
+        ' DownLoad, too, puts the station's own flag back.
+        AnswerAll(DialogResult.Yes)
+        AnswerAll(DialogResult.OK)
+        Run(m_form.DownLoadToolStripMenuItem, "DownLoadConfirmMessage", "downloadMessage")
+        Assert.Equal(1, Registers()(49251))
         ' Asked, and switched.
         Others.m_AccessMode = ModeOptionForm.AccessType.DoAsk
         AnswerAll(DialogResult.Yes, 2)
