@@ -58,6 +58,16 @@ Public Class Report
         Me.Close()
     End Sub
 
+    ''' <summary>
+    ''' Mono's preview draws through PrintControllerWithStatusDialog, whose hidden status form stays
+    ''' open after it and would keep the program from ending; it is closed with the report.
+    ''' </summary>
+    Private Sub Report_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().DeclaringType Is GetType(PrintControllerWithStatusDialog)).ToArray()
+            f.Close()
+        Next
+    End Sub
+
     Private Sub PrintDocument1_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
         m_row = 0
         m_pageCount = 0

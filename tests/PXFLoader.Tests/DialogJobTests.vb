@@ -228,6 +228,8 @@ Public Class DialogJobTests
             Others.m_prtNewFont = prtFont
         End Try
         Assert.True(Seen.Count = 4, String.Join(" | ", Seen))
+        ' Nothing the preview opened is left to keep the program from ending at File > Exit.
+        Assert.Equal({CType(m_form, Form)}, Application.OpenForms.Cast(Of Form))
         Assert.Matches("^1 / [1-9][0-9]*$", pages(0))
         Assert.Equal(pages(0), pages(1))
         Dim pdf As String = Nothing
