@@ -88,20 +88,32 @@ Public Class DataGridViewEx
     End Sub
 
     ''' <summary>
-    ''' Mono commits an edited cell before the handlers could refuse it. A changed cell is
-    ''' validated here first, before the current cell moves; a refused one stays current.
+    ''' Mono commits an edited cell before the handlers could refuse it: on Enter and on a mouse
+    ''' press, when the current cell moves, and when the grid is left. A changed cell is validated
+    ''' here first; a refused one stays current.
     ''' </summary>
+    Private Function ValidateDirtyCell() As Boolean
+        If Not (m_Mono AndAlso m_Dirty AndAlso IsCurrentCellInEditMode) Then Return True
+        Dim e As DataGridViewCellValidatingEventArgs = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), _
+            BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, _
+            New Object() {CurrentCellAddress.X, CurrentCellAddress.Y, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs)
+        m_ValidateDirty = True
+        OnCellValidating(e)
+        m_Dirty = False
+        Return Not e.Cancel
+    End Function
+
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
-        If m_Mono AndAlso m_Dirty AndAlso IsCurrentCellInEditMode AndAlso _
-           (columnIndex <> CurrentCellAddress.X OrElse rowIndex <> CurrentCellAddress.Y) Then
-            Dim e As DataGridViewCellValidatingEventArgs = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), _
-                BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, _
-                New Object() {CurrentCellAddress.X, CurrentCellAddress.Y, CurrentCell.EditedFormattedValue}, Nothing), DataGridViewCellValidatingEventArgs)
-            m_ValidateDirty = True
-            OnCellValidating(e)
-            m_Dirty = False
-            If e.Cancel Then Return False
-        End If
+        If (columnIndex <> CurrentCellAddress.X OrElse rowIndex <> CurrentCellAddress.Y) AndAlso Not ValidateDirtyCell() Then Return False
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
     End Function
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        If ValidateDirtyCell() Then MyBase.OnMouseDown(e)
+    End Sub
+
+    Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+        ValidateDirtyCell()
+        MyBase.OnLeave(e)
+    End Sub
 End Class

@@ -108,11 +108,7 @@ Public Class DialogJobTests
                                                 d.ListBoxItem.SelectedIndex = items.Count - 1
                                                 Return d.ButtonOK
                                             End Function)
-        Dim rect = grid.GetCellDisplayRectangle(grid.Columns("Value").Index, r, False)
-        Dim click As New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0)
-        CallPrivate(grid, "OnMouseDown", click)
-        CallPrivate(grid, "OnMouseUp", click)
-        CallPrivate(grid, "OnMouseClick", click)
+        ClickCell(grid, "Value", r)
         Application.DoEvents()
         Assert.Equal(1, Seen.Count)
         Assert.Equal(items.Select(Function(i) i.GetAttribute("text")), listed)

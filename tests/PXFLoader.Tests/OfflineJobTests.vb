@@ -33,8 +33,8 @@ Public Class OfflineJobTests
         Return Enumerable.Range(0, Grid.RowCount).Where(Function(i) Grid.Rows(i).Visible).Select(Function(i) CStr(Grid("AbbrName", i).Value)).ToList()
     End Function
 
-    Private Sub EditValue(abbr As String, text As String)
-        GridData.EditValue(Grid, abbr, text)
+    Private Sub EditValue(abbr As String, text As String, Optional leaveTo As Control = Nothing)
+        GridData.EditValue(Grid, abbr, text, leaveTo)
     End Sub
 
     Private Sub Save(file As String)
@@ -107,7 +107,8 @@ Public Class OfflineJobTests
         Assert.Equal("500.0", Cell("PVF"))
         Dim limits = Cell("AL1 A1-L", "Range")
         Dim alarms = CType(Grid("Value", RowOf("A1tP")), DataGridViewComboBoxCell).Items
-        EditValue("A1tP", CStr(alarms(5)))
+        ' This choice is left by a click on the group tree.
+        EditValue("A1tP", CStr(alarms(5)), Tree)
         Assert.Equal(5L, PC("A1tP"))
         Assert.NotEqual(limits, Cell("AL1 A1-L", "Range"))
         ' The high limit 300.0 now lies outside the deviation range: the error count follows.
@@ -117,11 +118,7 @@ Public Class OfflineJobTests
     <Fact>
     Public Sub MaskCheckBoxFlipsItsBitInTheDpRow()
         Dim before = PC("dSP1")
-        Dim rect = Grid.GetCellDisplayRectangle(Grid.Columns("Mask").Index, RowOf("MAN"), False)
-        Dim click As New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0)
-        CallPrivate(Grid, "OnMouseDown", click)
-        CallPrivate(Grid, "OnMouseUp", click)
-        CallPrivate(Grid, "OnMouseClick", click)
+        ClickCell(Grid, "Mask", RowOf("MAN"))
         Assert.Equal(before Xor 2L, PC("dSP1"))
         Assert.False(CBool(Cell("MAN", "Mask")))
     End Sub

@@ -155,10 +155,14 @@ Public Module GridData
         Throw New ArgumentException(abbr)
     End Function
 
-    ''' <summary>Types text into a row's Value cell (a combo's item text) and leaves the cell, as a user does.</summary>
-    Public Sub EditValue(grid As DataGridView, abbr As String, text As String)
+    ''' <summary>
+    ''' Types text into a row's Value cell (a combo's item text) and leaves the cell as a user does:
+    ''' by a click on the row's Abbr. cell, or on another control (leaveTo).
+    ''' </summary>
+    Public Sub EditValue(grid As DataGridView, abbr As String, text As String, Optional leaveTo As Control = Nothing)
         Dim r = RowOf(abbr)
         grid.Rows(r).Visible = True
+        grid.Focus()
         grid.CurrentCell = grid("Value", r)
         grid.BeginEdit(True)
         If TypeOf grid.EditingControl Is ComboBox Then
@@ -166,8 +170,17 @@ Public Module GridData
         Else
             grid.EditingControl.Text = text
         End If
-        grid.CurrentCell = grid("AbbrName", r)
+        If leaveTo Is Nothing Then ClickCell(grid, "AbbrName", r) Else leaveTo.Focus()
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>Clicks a cell through the grid's own mouse handling.</summary>
+    Public Sub ClickCell(grid As DataGridView, column As String, row As Integer)
+        Dim rect = grid.GetCellDisplayRectangle(grid.Columns(column).Index, row, False)
+        Dim click As New MouseEventArgs(MouseButtons.Left, 1, rect.X + rect.Width \ 2, rect.Y + rect.Height \ 2, 0)
+        CallPrivate(grid, "OnMouseDown", click)
+        CallPrivate(grid, "OnMouseUp", click)
+        CallPrivate(grid, "OnMouseClick", click)
     End Sub
 
     Public Function PC(abbr As String) As Long
