@@ -9,9 +9,11 @@ dotnet build tests/PXFLoader.Tests/PXFLoader.Tests.vbproj -nologo -v q
 dotnet build stubs/ControllerStub/ControllerStub.vbproj -nologo -v q -o stubs/bin
 gcc -shared -fPIC -o stubs/ptyfix.so stubs/ptyfix.c -ldl
 # Mono lists another process under its runtime's file name: the program runs from a copy of the
-# runtime named after it, so that its check for a second copy can see the first.
+# runtime named after it, so that its check for a second copy can see the first. A copy that is
+# already the runtime stays, so that a copy still running keeps its name.
 for d in src/bin/Debug/net48 tests/PXFLoader.Tests/bin/Debug/net48; do
-    cp -f "$(readlink -f "$(command -v mono)")" $d/PXFLoader
+    cmp -s "$(readlink -f "$(command -v mono)")" $d/PXFLoader ||
+        cp -f "$(readlink -f "$(command -v mono)")" $d/PXFLoader
 done
 # Printing goes to CUPS's PDF printer (PDF files in ~/PDF), the default printer here.
 pgrep -x cupsd >/dev/null || cupsd
@@ -33,9 +35,12 @@ test)
         awk -F'[:,] *' '{print $2 - $4 - $6 " passed, " $4 + $6 " failed"}'
     exit $status ;;
 start)
-    mono stubs/bin/ControllerStub.exe --link /dev/ttyUSB0 --stations 1,2 &
-    stub=$!
-    trap 'kill $stub' EXIT
+    # A stand-in starts only where nothing serves /dev/ttyUSB0 yet (a first start's, or a device).
+    if [ ! -e /dev/ttyUSB0 ]; then
+        mono stubs/bin/ControllerStub.exe --link /dev/ttyUSB0 --stations 1,2 &
+        stub=$!
+        trap 'kill $stub' EXIT
+    fi
     cd src/bin/Debug/net48
     if [ -n "$DISPLAY" ]; then ./PXFLoader PXFLoader.exe; else xvfb-run -a -s "-screen 0 1280x1024x24" ./PXFLoader PXFLoader.exe; fi ;;
 *)
