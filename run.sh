@@ -11,9 +11,9 @@ gcc -shared -fPIC -o stubs/ptyfix.so stubs/ptyfix.c -ldl
 # Mono lists another process under its runtime's file name: the program runs from a copy of the
 # runtime named after it, so that its check for a second copy can see the first. A copy that is
 # already the runtime stays, so that a copy still running keeps its name.
+runtime=$(readlink -f "$(command -v mono)")
 for d in src/bin/Debug/net48 tests/PXFLoader.Tests/bin/Debug/net48; do
-    cmp -s "$(readlink -f "$(command -v mono)")" $d/PXFLoader ||
-        cp -f "$(readlink -f "$(command -v mono)")" $d/PXFLoader
+    cmp -s "$runtime" $d/PXFLoader || cp -f "$runtime" $d/PXFLoader
 done
 # Printing goes to CUPS's PDF printer (PDF files in ~/PDF), the default printer here.
 pgrep -x cupsd >/dev/null || cupsd
