@@ -33,9 +33,10 @@ Public Class ModBusComm
     End Sub
 
     ''' <summary>
-    ''' WordDataLength and the word data arrays keep their values.
+    ''' WordDataLength and the word data arrays keep their values; the received bytes are emptied.
     ''' </summary>
     Public Sub Init()
+        Me.recvBufferByte = New Byte() {}
         Me.StationNo = 0
         Me.Address = 0
         Me.FunctionCode = 0

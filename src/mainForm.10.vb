@@ -52,34 +52,34 @@ Partial Public Class mainForm
         End Try
     End Sub
     ''' <summary>
-    ''' Runs on a serial port thread, not the UI thread. Each event replaces the received buffer,
-    ''' and mReadportEvent signals DoWaitReadPortEvent that a reply is there.
+    ''' Runs on a serial port thread, not the UI thread. A reply may come in several events: each
+    ''' adds its bytes to the received buffer, which m_sendMBC.Init empties before each request,
+    ''' and mReadportEvent signals DoWaitReadPortEvent once the reply is complete.
     ''' </summary>
     Private Sub SerialPort_DataReceived(ByVal sender As Object, ByVal e As SerialDataReceivedEventArgs)
 
         Dim sp As SerialPort = DirectCast(sender, SerialPort)
 
         Dim recvBuffer(1024) As Byte
-        Dim i, iSize As Integer
+        Dim i, iSize, n As Integer
         'データを一度に受信する
         'データの受信
 
-        iSize = sp.Read(recvBuffer, 0, 1024)
-
 
         Try
+            iSize = sp.Read(recvBuffer, 0, 1024)
 
             If iSize <= 0 Then
                 Exit Sub
             Else
-                ' Sized to the bytes actually read, so callers can use the array length as the
-                ' frame length. A read of 0 bytes leaves the previous buffer and the flag
-                ' untouched.
-                ReDim m_sendMBC.recvBufferByte(iSize - 1)
+                ' Sized to the bytes received so far, so callers can use the array length as the
+                ' frame length. A read of 0 bytes leaves the buffer and the flag untouched.
+                n = m_sendMBC.recvBufferByte.Length
+                ReDim Preserve m_sendMBC.recvBufferByte(n + iSize - 1)
                 For i = 0 To iSize - 1
-                    m_sendMBC.recvBufferByte(i) = recvBuffer(i)
+                    m_sendMBC.recvBufferByte(n + i) = recvBuffer(i)
                 Next
-                mReadportEvent = True
+                mReadportEvent = m_sendMBC.recvFunctionEnd
             End If
 
         Catch ex As Exception
@@ -435,6 +435,7 @@ Partial Public Class mainForm
             fStationSelcet = New StationSelect()
 
             fStationSelcet.ShowDialog()
+            fStationSelcet.Dispose()
 
             ' An empty selection after the dialog falls back to station 1.
             If (SelectStationItem.Equals("")) Then
@@ -461,6 +462,7 @@ Partial Public Class mainForm
             fStationMulti = New MultiStation(Me)
 
             fStationMulti.ShowDialog()
+            fStationMulti.Dispose()
 
         Catch ex As Exception
             MessageOutPut(ex.Message, 3)
@@ -758,7 +760,7 @@ stepOn1:
 
                         ' The filter also offers all files, so the extension is checked again
                         ' after the dialog. The test is that the name contains the extension.
-                        If (.FileName.Contains(strPXRPXGFileExt) = False) Then
+                        If (.FileName.ToLower.Contains(strPXRPXGFileExt) = False) Then
                             MessageOutPut(GetXMLMessage(CStr("extMessage")), 10)
                             Exit Sub
                         End If
@@ -871,8 +873,7 @@ stepOn1:
                 dout = m_tParameter.FormulaRound()
                 rvalue = True
                 Try
-                    ' A conversion failure only clears rvalue. The value from FormulaToValue is
-                    ' still written to the row.
+                    ' A conversion failure clears rvalue, and the row keeps the imported value.
                     rvalue = m_tParameter.FormulaToPCValue(lout)
 
 
@@ -881,7 +882,7 @@ stepOn1:
                 End Try
                 m_tParameter.FormulaToValue()
 
-                m_dataTable.Rows(irow).Item("PCValue") = m_tParameter.PCValue
+                If rvalue Then m_dataTable.Rows(irow).Item("PCValue") = m_tParameter.PCValue
 
             Else
                 m_dataTable.Rows(irow).Item("PCValue") = dValue

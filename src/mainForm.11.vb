@@ -229,8 +229,9 @@ Partial Public Class mainForm
                     m_PXFHashtable.Add("SPEd", 0.0)
                 End If
             End If
-            Dim cr As StreamReader = New StreamReader(fName, System.Text.Encoding.GetEncoding(EncodingCode))
             Dim SavePParaHashtable As New System.Collections.Hashtable
+            ' Using closes the file also when a line throws.
+            Using cr As StreamReader = New StreamReader(fName, System.Text.Encoding.GetEncoding(EncodingCode))
             Do
                 strData = cr.ReadLine()
                 Dim aa As String() = Nothing
@@ -249,6 +250,7 @@ Partial Public Class mainForm
                 End If
             Loop Until strData Is Nothing
             cr.Close()
+            End Using
             For i As Integer = 0 To m_DataChangetable.Rows.Count - 1
                 Dim wRow As DataRow = m_DataChangetable.Rows(i)
                 ' Only parameters present both in the file and among the new model's keys are

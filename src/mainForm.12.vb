@@ -279,6 +279,7 @@ Partial Public Class mainForm
             Dim ModeOptionForm As New ModeOptionForm
             Try
                 ModeOptionForm.ShowDialog()
+                ModeOptionForm.Dispose()
             Catch ex As Exception
                 MessageOutPut(ex.Message, 3)
             End Try

@@ -475,12 +475,14 @@ Partial Public Class mainForm
             ' With a limit of 60 and addresses 40001 to 40130 all present, frames of 60, 60 and 10
             ' words are sent.
             Do While maxdtBuff <= m_maxAdress
-                If (IsF13Address(maxdtBuff) = True) Then
+                ' An F13 address is skipped once the frame before it is sent, so that the
+                ' addresses after it start a frame of their own.
+                If (IsF13Address(maxdtBuff) = True And maxdtCnt = 0) Then
                     maxdtBuff = maxdtBuff + 1
                     Continue Do
                 End If
                 ' 40908 is left out here because it is written on its own after all data.
-                If (Not (m_AdressHashtable.Item(maxdtBuff) Is Nothing) And maxdtCnt < RECVSENDWORD_MAX And maxdtBuff <> 40908) Then
+                If (Not (m_AdressHashtable.Item(maxdtBuff) Is Nothing) And maxdtCnt < RECVSENDWORD_MAX And maxdtBuff <> 40908 And Not IsF13Address(maxdtBuff)) Then
                     If (maxdtCnt = 0) Then
                         maxdtCnt = 1
                         mWordAdress = maxdtBuff
@@ -545,8 +547,8 @@ Partial Public Class mainForm
         Finally
             If (m_AccessMode = ModeOptionForm.AccessType.NotModeSwitching) Then
                 If (bkPXRFlag.HasValue = True) Then
-                    ' Runs even after an exception, and its result replaces the return value.
-                    SndData = SetPXRFlag(stNo, bkPXRFlag)
+                    ' Runs even after an exception; a failed restore makes the result False.
+                    SndData = SetPXRFlag(stNo, bkPXRFlag) AndAlso SndData
                 End If
             End If
 

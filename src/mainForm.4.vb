@@ -312,10 +312,8 @@ Partial Public Class mainForm
             MessageOutPut(ex.Message, 3)
           End Try
           If addr <> 99999 Then
-            ' A duplicate address is not caught here. Hashtable.Add throws, and the outer
-            ' handler ends the whole setup, skipping the remaining rows, the ROW_ lookups and
-            ' the start-up calls.
-            m_AdressHashtable.Add(addr, row)
+            ' A repeated address keeps its first row, as the note above says.
+            If Not m_AdressHashtable.ContainsKey(addr) Then m_AdressHashtable.Add(addr, row)
             ' These only lower or raise the running values, so they must start beyond any real
             ' address before the loop. Example: addresses 30001, 40005 and 40100 give minimum
             ' 30001, send minimum 40005 and maximum 40100.

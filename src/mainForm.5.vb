@@ -269,6 +269,7 @@ Partial Public Class mainForm
                         Dim dlg As New ComboboxSelectForm(ButtonCell, e.RowIndex)
                         .CurrentCell = ButtonCell
                         dlg.ShowDialog()
+                        dlg.Dispose()
                     End With
                     '再計算
                     Call GridValueCompare()
@@ -568,10 +569,8 @@ Partial Public Class mainForm
 
             Dim bStr As Integer
             bStr = CInt("&" & mStr)
-            ' The / operator is floating division and CInt rounds half to even, so this is the
-            ' high byte only while the low byte stays below &H80. For example, &H0201 gives 2, but
-            ' &H0180 also gives 2.
-            Select Case CInt(bStr / 256)
+            ' The high byte chooses the formula: &H0201 and &H02FF both give 2.
+            Select Case bStr \ 256
                 Case &H1
                     cFlag = ColorFormula1()
                 Case &H2

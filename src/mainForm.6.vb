@@ -38,8 +38,8 @@ Partial Public Class mainForm
             strBuff = sr.ReadLine
             ' The four header lines must come in this order: a line containing CONSTVER1, then
             ' "PILC:", "SerNo:" and "Ver:". If the file has fewer than four lines, ReadLine
-            ' returns Nothing and Contains throws; the Catch reports it and the function returns
-            ' False.
+            ' returns Nothing and Contains throws; the Catch closes the file, reports it and the
+            ' function returns False.
             If strBuff.Contains(CONSTVER1) = False Then
                 sr.Close()
                 MessageOutPut(GetXMLMessage("loadErrorMessage1"), 3)
@@ -111,6 +111,7 @@ Partial Public Class mainForm
             sr.Close()
             ret = True
         Catch ex As Exception
+            If Not sr Is Nothing Then sr.Close()
             MessageOutPut(ex.Message, 3)
         End Try
 
@@ -120,8 +121,8 @@ Exit1:
     End Function
 
     ''' <summary>
-    ''' Writes the parameter file that CSVToDataGrid reads. Errors are shown here and are not passed
-    ''' to the caller.
+    ''' Writes the parameter file that CSVToDataGrid reads. Errors are passed to the caller, which
+    ''' shows them and reports no success.
     ''' </summary>
     Private Sub SaveCsv(ByVal fName As String)
         Dim strBuff As String = ""
@@ -176,7 +177,7 @@ Exit1:
 
         Catch ex As Exception
             sw.Close()
-            MessageOutPut(ex.Message, 3)
+            Throw
         End Try
 
     End Sub
@@ -276,7 +277,7 @@ Exit1:
         Catch ex As Exception
             sw.Close()
 
-            MessageOutPut(ex.Message, 3)
+            Throw
         End Try
 
     End Sub
@@ -524,10 +525,12 @@ Exit1:
             ' read of 3 words starting at 100 is sent.
             Do While i <= m_maxAdress
 
-                If IsF13Address(i) = True Then
+                ' An F13 address is skipped once the block before it is read, so that the
+                ' addresses after it start a block of their own.
+                If IsF13Address(i) = True And cntSendWord = 0 Then
                     i = i + 1
                 Else
-                    If Not m_AdressHashtable(i) Is Nothing And cntSendWord < RECVSENDWORD_MAX Then
+                    If Not m_AdressHashtable(i) Is Nothing And cntSendWord < RECVSENDWORD_MAX And Not IsF13Address(i) Then
                         If flgStartSendWorld = False Then
                             flgStartSendWorld = True
                             si = i
@@ -588,11 +591,10 @@ nx1:
             MessageOutPut(ex.Message, 3)
         Finally
             If m_AccessMode = ModeOptionForm.AccessType.NotModeSwitching Then
-                ' When this call switched the device mode, the result of switching it back
-                ' replaces the return value. A good read followed by a failed restore returns
-                ' False, and a failed read can still return True. This block also runs after every
-                ' early Return False inside the Try.
-                If Not flgReMode Is Nothing Then RcvData = SetPXRFlag(stNo, flgReMode)
+                ' When this call switched the device mode, it is switched back. A good read
+                ' followed by a failed restore returns False, and a failed read stays False. This
+                ' block also runs after every early Return False inside the Try.
+                If Not flgReMode Is Nothing Then RcvData = SetPXRFlag(stNo, flgReMode) AndAlso RcvData
             End If
 
         End Try

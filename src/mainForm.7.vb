@@ -515,7 +515,8 @@ Partial Public Class mainForm
             End Select
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            ' Only logged: mode 3 would set the label that may have failed, and fail again.
+            MessageOutPut(ex.Message, 1)
         End Try
 
     End Sub

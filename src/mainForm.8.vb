@@ -408,6 +408,7 @@ Partial Public Class mainForm
         Dim HlpFrm As New HelpForm
         Try
             HlpFrm.ShowDialog()
+            HlpFrm.Dispose()
         Catch ex As Exception
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try

@@ -542,6 +542,7 @@ Partial Public Class mainForm
             ' serial-number labels, and it opens as a modal dialog.
             OutputDoc = New Report(DataGridView1, PILCToolStripStatusLabel.Text, SerNoToolStripStatusLabel.Text)
             OutputDoc.ShowDialog()      'Dialog mentioned 
+            OutputDoc.Dispose()
         Catch ex As Exception
             MessageOutPut(ex.Message, MessageType.Err)
         End Try
@@ -764,6 +765,7 @@ Partial Public Class mainForm
             'Form.ShowDialog Method
             'Shows the form as a modal dialog box.             
             frmLanguage.ShowDialog()
+            frmLanguage.Dispose()
         Catch ex As Exception
             MessageOutPut(ex.Message, MessageType.Err)
         End Try

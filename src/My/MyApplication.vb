@@ -25,12 +25,15 @@ Namespace My
             m_newFont = My.Settings.Font
             m_Language = My.Settings.Language
             m_prtNewFont = My.Settings.prtFont
+            ' The language folders and the log lie beside the program, however it was started.
+            Directory.SetCurrentDirectory(Path.GetDirectoryName(versionInfo.FileName))
 
             m_Chinese = m_Language.Equals("Chinese")
             ' The language folder is looked up relative to the current directory. An unknown
             ' language falls back to English and saves that choice.
             If Not Directory.Exists("" & m_Language) Then
                 m_Language = "English"
+                m_Chinese = False
                 My.Settings.Language = "English"
             End If
             ' Order matters: the file names are set before loading, and loading comes before
@@ -72,9 +75,8 @@ Namespace My
 
                     For Each xmlNode In xmlMessagesDoc.SelectNodes("//setting")
                         xmlElem = CType(xmlNode, XmlElement)
-                        ' Add throws on a duplicate name, and the catch then skips all later
-                        ' entries.
-                        m_MessageHashtable.Add(xmlElem.GetAttribute("name"), xmlElem.GetAttribute("value"))
+                        ' A repeated name keeps its first text.
+                        If Not m_MessageHashtable.ContainsKey(xmlElem.GetAttribute("name")) Then m_MessageHashtable.Add(xmlElem.GetAttribute("name"), xmlElem.GetAttribute("value"))
                     Next
                 End If
             Catch ex As Exception
@@ -114,8 +116,9 @@ Namespace My
                     End
                 End If
             Catch ex As Exception
-                ' A parse error is reported, but startup goes on with whatever documents loaded.
+                ' A file that does not parse ends the program, as a missing one does.
                 MessageOutPut(ex.Message, 3)
+                End
             End Try
         End Sub
 

@@ -138,6 +138,10 @@ Public Class OfflineJobTests
         Assert.Equal(2222L, PC("SV"))
         Assert.Equal("222.2", Cell("SV"))
         Assert.Equal(CType(Grid("Value", RowOf("MAN")), DataGridViewComboBoxCell).Items(1), Cell("MAN"))
+        ' A value that is no number ends the load, and the file is closed: it can be written again.
+        IO.File.WriteAllLines(file, lines.Take(4).Concat({"SV,x"}))
+        Load(file)
+        Assert.Equal(2222L, PC("SV"))
         ' A file without the header is refused.
         IO.File.WriteAllLines(file, {"SV,1"})
         Load(file)
@@ -254,7 +258,8 @@ Public Class PxrStartTests
         Dim second As Process = Nothing
         Try
             Threading.Thread.Sleep(3000)
-            second = Process.Start(New ProcessStartInfo(Path.Combine(Dir, "PXFLoader"), "PXFLoader.exe") With {.WorkingDirectory = Dir, .UseShellExecute = False})
+            ' Started from another folder, it still finds its language files beside it.
+            second = Process.Start(New ProcessStartInfo(Path.Combine(Dir, "PXFLoader"), Path.Combine(Dir, "PXFLoader.exe")) With {.WorkingDirectory = Path.GetTempPath(), .UseShellExecute = False})
             Dim refused = False
             For i = 1 To 100
                 refused = IO.File.Exists(log) AndAlso IO.File.ReadAllText(log).Contains(Msg("DiagnosticsProcess"))

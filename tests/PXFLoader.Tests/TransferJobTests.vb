@@ -201,6 +201,34 @@ Public Class TransferJobTests
     End Sub
 
     <Fact>
+    Public Sub AFailedTransferOnAStationInTheOtherModeIsNoSuccess()
+        Open(1, "--mode pxr --missing 40005")
+        For Each item In {m_form.UpLoadToolStripMenuItem, m_form.DownLoadToolStripMenuItem}
+            AnswerAll(DialogResult.Yes)
+            AnswerAll(DialogResult.OK)
+            Run(item, If(item Is m_form.UpLoadToolStripMenuItem, "UpLoadConfirmMessage", "DownLoadConfirmMessage"), "errorCODE2")
+            Assert.Equal(1, Registers()(49251))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OldFirmwareSkipsItsMissingRegisterAndKeepsTheOthersInPlace()
+        ' SLPU (40006) came with F13: an F12 station's tiM1 (40007) is read and written at its own register.
+        Open(1, "--version F12")
+        EditValue("tiM1", "2.00")
+        AnswerAll(DialogResult.Yes)
+        AnswerAll(DialogResult.OK)
+        Run(m_form.UpLoadToolStripMenuItem, "UpLoadConfirmMessage", "uploadMessage")
+        Assert.Equal(90L, PC("tiM1"))
+        EditValue("tiM1", "2.00")
+        AnswerAll(DialogResult.Yes)
+        AnswerAll(DialogResult.OK)
+        Run(m_form.DownLoadToolStripMenuItem, "DownLoadConfirmMessage", "downloadMessage")
+        Assert.Equal(120, Registers()(40007))
+        Assert.Equal(100, Registers()(40006))
+    End Sub
+
+    <Fact>
     Public Sub MultiStationDownLoadGivesOneResultEach()
         Open(1, "--stations 1,2")
         EditValue("SV", "123.4")
