@@ -873,7 +873,7 @@ stepOn1:
                 dout = m_tParameter.FormulaRound()
                 rvalue = True
                 Try
-                    ' A conversion failure clears rvalue, and the row keeps the imported value.
+                    ' A conversion failure clears rvalue, and the row keeps the value set above.
                     rvalue = m_tParameter.FormulaToPCValue(lout)
 
 
