@@ -76,10 +76,6 @@ Public Module Others
 #End Region
 
 #Region "Enums"
-    Public Enum MessageType
-        Err = 3
-    End Enum
-
     Public Enum MsgLvl
         err_fatal = 3
     End Enum

@@ -28,7 +28,7 @@ Partial Public Class mainForm
                 End If
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Private Sub DataGridView1_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -48,7 +48,7 @@ Partial Public Class mainForm
 
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     ''' <summary>
@@ -83,7 +83,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -113,7 +113,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -151,7 +151,7 @@ Partial Public Class mainForm
             End If
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -167,7 +167,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -191,7 +191,7 @@ Partial Public Class mainForm
             My.Application.DoEvents()
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -246,7 +246,7 @@ Partial Public Class mainForm
                 .Width = gridColumnWidth(5)
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -309,7 +309,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         End Try
 
@@ -327,7 +327,7 @@ Partial Public Class mainForm
             End If
             m_LoadEventFlag = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         End Try
     End Sub
@@ -339,7 +339,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -353,7 +353,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -368,7 +368,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -383,7 +383,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -398,7 +398,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         End Try
     End Sub
@@ -422,7 +422,7 @@ Partial Public Class mainForm
 
             MessageOutPut(GetXMLMessage("commMessage"), 10)
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         End Try
     End Sub
@@ -442,7 +442,7 @@ Partial Public Class mainForm
                 SelectStationItem = "1"
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -465,7 +465,7 @@ Partial Public Class mainForm
             fStationMulti.Dispose()
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -501,7 +501,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         Finally
             ' Runs on every path, including a failed connect, so the port is closed and the form
@@ -525,7 +525,7 @@ Partial Public Class mainForm
                 .SelectedNode = Nothing
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -554,7 +554,7 @@ Partial Public Class mainForm
         setTCByTCUS(ROW_TCUS)
         setMinMaxBySvLSvh(False)
 
-        Recalculation(2)
+        Recalculation(CalculationFlag.NotChangeViewValue)
         '２つ先跳びチェック
         setMask()
         '内部マスクセットを行う
@@ -596,7 +596,7 @@ Partial Public Class mainForm
         SetAlarmATP()
         setTCByTCUS(ROW_TCUS)
         setMinMaxBySvLSvh(False)
-        Recalculation(2)
+        Recalculation(CalculationFlag.NotChangeViewValue)
         '２つ先跳びチェック
         setMask()
         '内部マスクセットを行う
@@ -625,11 +625,11 @@ Partial Public Class mainForm
         ' The password is checked before any connection is made, so a wrong or empty entry never
         ' touches the port.
         If (strPass.Equals("")) Then
-            MessageOutPut(GetXMLMessage(CStr("PasswordIsEmptyOrCanceled")), 3)
+            MessageOutPut(GetXMLMessage(CStr("PasswordIsEmptyOrCanceled")), MsgLvl.err_fatal)
             Exit Sub
         End If
         If (strPass.Equals("PASSWORD_PLACEHOLDER") = False) Then
-            MessageOutPut(GetXMLMessage(CStr("PasswordIsMismatch")), 3)
+            MessageOutPut(GetXMLMessage(CStr("PasswordIsMismatch")), MsgLvl.err_fatal)
             Exit Sub
         End If
         Try
@@ -685,11 +685,11 @@ stepOn1:
                     MsgBox(GetXMLMessage("PXModeSwitchOK") + vbCrLf + GetXMLMessage("PXFModeSwitchReset"), vbOKOnly + vbInformation, Me.Text)
                     rvalue = ResetPXF(tmpStationSelect)
                     If rvalue = False Then
-                        MessageOutPut(GetXMLMessage("PXFResetFailed"), 3)
+                        MessageOutPut(GetXMLMessage("PXFResetFailed"), MsgLvl.err_fatal)
                         Exit Sub
                     End If
                 Else
-                    MessageOutPut(GetXMLMessage("PXModeSwitchFailed"), 3)
+                    MessageOutPut(GetXMLMessage("PXModeSwitchFailed"), MsgLvl.err_fatal)
                 End If
             Finally
                 If (SerialPort1.IsOpen = True) Then SerialPort1.Close()
@@ -783,7 +783,7 @@ stepOn1:
                         setTCByTCUS(ROW_TCUS)
                         setMinMaxBySvLSvh(True)
                         ReBGColor(0)
-                        Recalculation(2)
+                        Recalculation(CalculationFlag.NotChangeViewValue)
                         setMask()
 
                         SetGridInitValue()
@@ -796,7 +796,7 @@ stepOn1:
                         End If
                         MessageOutPut(strMSG, 10)
                     Catch ex As Exception
-                        MessageOutPut(ex.Message, 3)
+                        MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
                     End Try
@@ -804,7 +804,7 @@ stepOn1:
                 End If
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
 
         End Try
@@ -889,7 +889,7 @@ stepOn1:
 
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
 
         End Try
     End Sub

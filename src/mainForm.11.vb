@@ -99,7 +99,7 @@ Partial Public Class mainForm
             m_dataTable.Rows.Item(ROW_PVD).Item("PCValue") = mPVd
             m_dataTable.Rows.Item(ROW_PVT).Item("PCValue") = mPVt
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
         End Try
     End Sub
@@ -176,7 +176,7 @@ Partial Public Class mainForm
             m_dataTable.Rows.Item(ROW_PVD).Item("PCValue") = mPVd
             m_dataTable.Rows.Item(ROW_PVT).Item("PCValue") = mPVt
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
         End Try
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class mainForm
             End If
             b = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
         End Try
         Return b
@@ -527,7 +527,7 @@ Partial Public Class mainForm
             End If
             PXRPXGValue = fval
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             PXRPXGValue = fval
         End Try
     End Function
@@ -559,7 +559,7 @@ Partial Public Class mainForm
                 GetUnitNameByAbbrName = GetGridValueByAbbrName(mAbbr, mUnitName)
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             GetUnitNameByAbbrName = False
         Finally
         End Try
@@ -606,7 +606,7 @@ Partial Public Class mainForm
             End If
         Catch ex As Exception
             CheckDo = False
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
         End Try
     End Function

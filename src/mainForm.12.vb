@@ -267,12 +267,12 @@ Partial Public Class mainForm
     Private Sub ModeOptionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemModeOption.Click
         Dim strPassword As String = InputBox(GetXMLMessage("OptionInputPassword"), GetXMLMessage("OptionPasswordTitle"))
         If strPassword.Equals("") Then
-            MessageOutPut(GetXMLMessage("PasswordIsEmptyOrCanceled"), 3)
+            MessageOutPut(GetXMLMessage("PasswordIsEmptyOrCanceled"), MsgLvl.err_fatal)
             Return
         End If
 
         If strPassword.Equals("YOUR_OPTION_PASSWORD") = False Then
-            MessageOutPut(GetXMLMessage("PasswordIsMismatch"), 3)
+            MessageOutPut(GetXMLMessage("PasswordIsMismatch"), MsgLvl.err_fatal)
             Return
         Else
             ' Exceptions from the dialog are shown as messages and not rethrown.
@@ -281,7 +281,7 @@ Partial Public Class mainForm
                 ModeOptionForm.ShowDialog()
                 ModeOptionForm.Dispose()
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, MsgLvl.err_fatal)
             End Try
 
 
@@ -308,7 +308,7 @@ Partial Public Class mainForm
             ' this returns.
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -322,7 +322,7 @@ Partial Public Class mainForm
                 setTC_FPAndF(pcVal)
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -344,7 +344,7 @@ Partial Public Class mainForm
 
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 

@@ -36,7 +36,7 @@ Partial Public Class mainForm
     Public SendFlagString As String = "0"
     Public RecvFlagString As String = "0"
 
-    Public MessageOutNum As Integer = 3
+    Public MessageOutNum As Integer = MsgLvl.err_fatal
 
 #End Region
 

@@ -76,7 +76,7 @@ Partial Public Class mainForm
             Me.StatusStripUpdateLabel.Font = m_newFont
             Me.Icon = My.Resources.PXFLoader
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     ''' <summary>
@@ -145,7 +145,7 @@ Partial Public Class mainForm
             End If
             m_AccessMode = My.Settings.AccessMode
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Private Sub mainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -185,7 +185,7 @@ Partial Public Class mainForm
             Me.ActiveControl = DataGridView1
             m_LoadEventFlag = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     ''' <summary>
@@ -211,7 +211,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Private Sub InitGroupTreeView(ByVal mLanguage As String)
@@ -259,14 +259,14 @@ Partial Public Class mainForm
                 End If
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Public Sub GroupTreeViewOnAfterSelect(ByVal sender As [Object], ByVal tvea As TreeViewEventArgs)
         Try
             SelectGridData(tvea.Node.Tag)
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -322,7 +322,7 @@ Partial Public Class mainForm
                 SerialPort1.Close()
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
     Public Function Connect() As Boolean
@@ -334,7 +334,7 @@ Partial Public Class mainForm
                 Call SerialPort1.Close()
             End If
             If (IsNothing(cmbPortName.Text) Or Trim(cmbPortName.Text).Equals("") = True) Then
-                Call MessageOutPut(GetXMLMessage("SerialPortMessage"), 3)
+                Call MessageOutPut(GetXMLMessage("SerialPortMessage"), MsgLvl.err_fatal)
                 Connect = False
                 Exit Function
             End If
@@ -363,7 +363,7 @@ Partial Public Class mainForm
             SerialPort1.Open()
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             Connect = False
         End Try
     End Function
@@ -543,7 +543,7 @@ Partial Public Class mainForm
             End If
             SndData = Res
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
             If (m_AccessMode = ModeOptionForm.AccessType.NotModeSwitching) Then
                 If (bkPXRFlag.HasValue = True) Then
@@ -558,7 +558,7 @@ Partial Public Class mainForm
         SndCommand = False
         Try
             If (SerialPort1.IsOpen = False) Then
-                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), MsgLvl.err_fatal)
                 Return SndCommand
             End If
             Call m_sendMBC.Init()
@@ -568,7 +568,7 @@ Partial Public Class mainForm
             End If
             SndCommand = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Function
     Private Function ReadFROMCtrlState(ByRef CtrlFROMState As UShort) As Boolean
@@ -578,7 +578,7 @@ Partial Public Class mainForm
         ReadFROMCtrlState = True
         Try
             If (SerialPort1.IsOpen = False) Then
-                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), MsgLvl.err_fatal)
                 ReadFROMCtrlState = False
                 Return ReadFROMCtrlState
             End If
@@ -595,7 +595,7 @@ Partial Public Class mainForm
                 CtrlFROMState = m_sendMBC.ReadWordData(ChangeAdress(40114))
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             ReadFROMCtrlState = False
         End Try
     End Function
@@ -604,7 +604,7 @@ Partial Public Class mainForm
         SendFROMCtrlState = True
         Try
             If (SerialPort1.IsOpen = False) Then
-                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                Call MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), MsgLvl.err_fatal)
                 SendFROMCtrlState = False
                 Return SendFROMCtrlState
             End If
@@ -616,7 +616,7 @@ Partial Public Class mainForm
             ' closed or an exception occurs.
             Call RcvSendRetry(2)
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             SendFROMCtrlState = False
         End Try
     End Function
@@ -642,7 +642,7 @@ Partial Public Class mainForm
             End If
             Return True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Function
     Private Function RcvWait() As Boolean
@@ -663,7 +663,7 @@ Partial Public Class mainForm
             End If
             Return True
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Function
 End Class

@@ -117,7 +117,7 @@ Partial Public Class mainForm
       End If
     Catch ex As Exception
       ' Any failure leaves the table partly filled, and the grid setup still uses it.
-      MessageOutPut(ex.Message, 3)
+      MessageOutPut(ex.Message, MsgLvl.err_fatal)
     End Try
   End Sub
 
@@ -309,7 +309,7 @@ Partial Public Class mainForm
             ' key and the loop carries on.
             m_AbbrNameHashtable.Add(rowdat.Item("AbbrName"), row)
           Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
           End Try
           If addr <> 99999 Then
             ' A repeated address keeps its first row, as the note above says.
@@ -396,7 +396,7 @@ Partial Public Class mainForm
       DataGridView1.CurrentCell = DataGridView1(3, 0)
       Me.ActiveControl = DataGridView1
     Catch ex As Exception
-      MessageOutPut(ex.Message, 3)
+      MessageOutPut(ex.Message, MsgLvl.err_fatal)
     End Try
   End Sub
 
@@ -430,13 +430,13 @@ Partial Public Class mainForm
           With DataGridView1.Rows(i).Cells
             Select Case p_color
               Case 1
-                If .Item("Value").Style.ForeColor = m_CharColor(2) Then
+                If .Item("Value").Style.ForeColor = m_CharColor(CharColor.CharColorCheck) Then
                   rcd = True
                 Else
                   rcd = False
                 End If
               Case 2
-                If .Item("Value").Style.ForeColor = m_CharColor(3) Then
+                If .Item("Value").Style.ForeColor = m_CharColor(CharColor.CharColorError) Then
                   rcd = True
                 Else
                   rcd = False
@@ -448,10 +448,10 @@ Partial Public Class mainForm
                   rcd = False
                 End If
               Case Else
-                If .Item("Value").Style.ForeColor = m_CharColor(2) Then
+                If .Item("Value").Style.ForeColor = m_CharColor(CharColor.CharColorCheck) Then
                   rcd = True
                 End If
-                If .Item("Value").Style.ForeColor = m_CharColor(3) Then
+                If .Item("Value").Style.ForeColor = m_CharColor(CharColor.CharColorError) Then
                   rcd = True
                 End If
             End Select
@@ -506,7 +506,7 @@ Partial Public Class mainForm
         RichTextBox1.Text = ""
       End If
     Catch Ex As Exception
-      MessageOutPut(Ex.Message, 3)
+      MessageOutPut(Ex.Message, MsgLvl.err_fatal)
     End Try
   End Sub
 

@@ -165,9 +165,9 @@ Partial Public Class mainForm
                     ' The text is colour 1 when the cell matches InitValue and colour 2 when it
                     ' differs from it.
                     If tgrid.Rows(e.RowIndex).Cells("Value").Value = m_dataTable.Rows(e.RowIndex)("InitValue") Then
-                        tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(1)
+                        tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorInit)
                     Else
-                        tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(2)
+                        tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorCheck)
                     End If
 
                     '補正
@@ -222,9 +222,9 @@ Partial Public Class mainForm
                         End If
 
                         If tgrid.Rows(e.RowIndex).Cells("Value").Value = m_dataTable.Rows(e.RowIndex)("InitValue") Then
-                            tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(1)
+                            tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorInit)
                         Else
-                            tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(2)
+                            tgrid.Rows(e.RowIndex).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorCheck)
                         End If
                     End If
                 Else
@@ -235,9 +235,9 @@ Partial Public Class mainForm
 
                 '再計算
                 If mRecalc.Equals("1") Then
-                    Call Recalculation(0)
+                    Call Recalculation(CalculationFlag.NotChangeValue)
                 ElseIf mRecalc.Equals("9") Then
-                    Call Recalculation(0)
+                    Call Recalculation(CalculationFlag.NotChangeValue)
 
                     'マスク
                     Call setMask()
@@ -251,7 +251,7 @@ Partial Public Class mainForm
         Catch ex As Exception
             ' This reports at level 3 and leaves e.Cancel False, so the cell is left even though
             ' processing stopped.
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -276,7 +276,7 @@ Partial Public Class mainForm
                 End If
             End If
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -525,7 +525,7 @@ Partial Public Class mainForm
             ' re-entrantly here.
             My.Application.DoEvents()
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -551,7 +551,7 @@ Partial Public Class mainForm
             Next i
             My.Application.DoEvents()
         Catch ex As Exception
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -620,7 +620,7 @@ Partial Public Class mainForm
 
         Catch ex As Exception
             GetBGColor = False
-            Call MessageOutPut(ex.Message, 3)
+            Call MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Function

@@ -42,7 +42,7 @@ Partial Public Class mainForm
             ' function returns False.
             If strBuff.Contains(CONSTVER1) = False Then
                 sr.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage1"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage1"), MsgLvl.err_fatal)
                 Return False
             End If
 
@@ -51,7 +51,7 @@ Partial Public Class mainForm
             strCSV = sr.ReadLine
             If strCSV.Contains("PILC:") = False Then
                 sr.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage2"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage2"), MsgLvl.err_fatal)
                 Return False
             End If
 
@@ -59,7 +59,7 @@ Partial Public Class mainForm
             strVersion = sr.ReadLine
             If strVersion.Contains("SerNo:") = False Then
                 sr.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage3"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage3"), MsgLvl.err_fatal)
                 Return False
             End If
 
@@ -67,7 +67,7 @@ Partial Public Class mainForm
             strBuff = sr.ReadLine
             If strBuff.Contains("Ver:") = False Then
                 sr.Close()
-                MessageOutPut(GetXMLMessage("loadErrorMessage4"), 3)
+                MessageOutPut(GetXMLMessage("loadErrorMessage4"), MsgLvl.err_fatal)
                 Return False
             End If
 
@@ -112,7 +112,7 @@ Partial Public Class mainForm
             ret = True
         Catch ex As Exception
             If Not sr Is Nothing Then sr.Close()
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
 Exit1:
@@ -370,13 +370,13 @@ Exit1:
 
                         MessageOutPut(GetXMLMessage("loadMessage"), 10)
                     Catch ex As Exception
-                        MessageOutPut(ex.Message, 3)
+                        MessageOutPut(ex.Message, MsgLvl.err_fatal)
                     End Try
                 End If
 
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -407,7 +407,7 @@ Exit1:
                 MessageOutPut(GetXMLMessage("saveMessage"), 10)
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -460,7 +460,7 @@ Exit1:
 
             End With
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             SaveCSVAndText = False
         End Try
 
@@ -491,7 +491,7 @@ Exit1:
 
 
             If Not SerialPort1.IsOpen Then
-                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), 3)
+                MessageOutPut(GetXMLMessage("SerialPortConnectMessage"), MsgLvl.err_fatal)
                 Return False
             End If
             ' An empty grid has no addresses to fill, so nothing is sent.
@@ -588,7 +588,7 @@ nx1:
             RcvData = True
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
             If m_AccessMode = ModeOptionForm.AccessType.NotModeSwitching Then
                 ' When this call switched the device mode, it is switched back. A good read
@@ -675,7 +675,7 @@ nx1:
             End If
 Exit1:
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
         Return ret
@@ -685,7 +685,7 @@ Exit1:
         Try
             Me.Close()
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -906,7 +906,7 @@ Exit1:
             ToolStripMenuItemModeOption.ToolTipText = StrToolTip
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 

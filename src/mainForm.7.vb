@@ -32,7 +32,7 @@ Partial Public Class mainForm
             ReBGColor(0)
 
             '再計算
-            Recalculation(0)
+            Recalculation(CalculationFlag.NotChangeValue)
 
             'マスク設定
             setMask()
@@ -78,7 +78,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
 
             If SerialPort1.IsOpen = True Then
@@ -133,7 +133,7 @@ Partial Public Class mainForm
                     setMinMaxBySvLSvh(False)
 
                     ReBGColor(0)
-                    Recalculation(2)
+                    Recalculation(CalculationFlag.NotChangeViewValue)
 
                     'マスクを設定
                     setMask()
@@ -153,7 +153,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
 
             If SerialPort1.IsOpen = True Then
@@ -204,7 +204,7 @@ Partial Public Class mainForm
             Application.DoEvents()
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -255,7 +255,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             GetGridValueByAdress = False
         End Try
 
@@ -304,7 +304,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             SetGridValueByAdress = False
         End Try
 
@@ -365,7 +365,7 @@ Partial Public Class mainForm
 
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             SetCompareColorByAdress = False
         End Try
 
@@ -403,7 +403,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             GetGridValueByAbbrName = False
         End Try
 
@@ -440,7 +440,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
             GetGridPCValueByAbbrName = False
         End Try
 
@@ -461,7 +461,7 @@ Partial Public Class mainForm
             If rtnflag Then MessageOutPut(Others.GetXMLMessage("reportMessage"), 10)
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
 
@@ -700,7 +700,7 @@ Partial Public Class mainForm
             End Select
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -920,7 +920,7 @@ Partial Public Class mainForm
             mOldPvdValue = mIRegisterValue
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, 3)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub

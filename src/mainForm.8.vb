@@ -298,9 +298,9 @@ Partial Public Class mainForm
 
         Try
             For i = 0 To DataGridView1.RowCount - 1
-                ' A cell drawn in m_CharColor(3) marks an invalid value; the check relies on that
+                ' A cell drawn in m_CharColor(CharColor.CharColorError) marks an invalid value; the check relies on that
                 ' colour alone.
-                If DataGridView1.Rows(i).Cells("Value").Style.ForeColor = m_CharColor(3) Then
+                If DataGridView1.Rows(i).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorError) Then
                     tbVSDVSP = CStr(DataGridView1.Rows(i).Cells("AbbrName").Value)
                     If tVSDAbb.Equals("") Then
                         tVSDAbb = tbVSDVSP + ", "

@@ -169,7 +169,7 @@ Partial Public Class mainForm
             ' Lets pending paint messages run so the grid repaints before control returns.
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -294,7 +294,7 @@ Partial Public Class mainForm
             StatusStripUpdate.Text = Space(3 - iUpdate.ToString.Length) & iUpdate.ToString
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 #End Region
@@ -368,7 +368,7 @@ Partial Public Class mainForm
                     e.AdvancedBorderStyle.Top = System.Windows.Forms.DataGridViewAdvancedCellBorderStyle.None
             End Select
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -405,7 +405,7 @@ Partial Public Class mainForm
                 End If
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -439,7 +439,7 @@ Partial Public Class mainForm
             End If
 
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 #End Region
@@ -492,7 +492,7 @@ Partial Public Class mainForm
             iRow = e.RowIndex
             MaskCellDoubleClick(iRow, dgv)
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -525,7 +525,7 @@ Partial Public Class mainForm
             End If
             tDatarow = Nothing
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -544,7 +544,7 @@ Partial Public Class mainForm
             OutputDoc.ShowDialog()      'Dialog mentioned 
             OutputDoc.Dispose()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -570,7 +570,7 @@ Partial Public Class mainForm
                 ComputebP = True
             End If
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Function
     ''' <summary>
@@ -612,7 +612,7 @@ Partial Public Class mainForm
             ' back.
             DataGridView1.Rows(iRow).Cells("Value").Value = Format(m_dataTable.Rows(iRow).Item("PCValue"), "X4").ToString
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -646,7 +646,7 @@ Partial Public Class mainForm
             Next
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
     End Sub
@@ -747,7 +747,7 @@ Partial Public Class mainForm
             Next
             My.Application.DoEvents()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -767,7 +767,7 @@ Partial Public Class mainForm
             frmLanguage.ShowDialog()
             frmLanguage.Dispose()
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -788,7 +788,7 @@ Partial Public Class mainForm
             ToolStripMenuItemBR38400.Checked = False
             ToolStripMenuItemBR115k.Checked = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -806,7 +806,7 @@ Partial Public Class mainForm
             ToolStripMenuItemBR38400.Checked = False
             ToolStripMenuItemBR115k.Checked = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -824,7 +824,7 @@ Partial Public Class mainForm
             ToolStripMenuItemBR38400.Checked = True
             ToolStripMenuItemBR115k.Checked = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -843,7 +843,7 @@ Partial Public Class mainForm
             ToolStripMenuItemBR38400.Checked = False
             ToolStripMenuItemBR115k.Checked = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -863,7 +863,7 @@ Partial Public Class mainForm
             ToolStripMenuItemPTOdd.Checked = False
             ToolStripMenuItemPTNone.Checked = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -881,7 +881,7 @@ Partial Public Class mainForm
             ToolStripMenuItemPTOdd.Checked = True
             ToolStripMenuItemPTNone.Checked = False
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 
@@ -899,7 +899,7 @@ Partial Public Class mainForm
             ToolStripMenuItemPTOdd.Checked = False
             ToolStripMenuItemPTNone.Checked = True
         Catch ex As Exception
-            MessageOutPut(ex.Message, MessageType.Err)
+            MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
 #End Region

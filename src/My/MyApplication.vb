@@ -49,7 +49,7 @@ Namespace My
                 ' Runs after the message table is built because the text comes from it. The count
                 ' includes this process, so more than one means another copy is running. End stops
                 ' at once, without running Shutdown.
-                MessageOutPut(GetXMLMessage("DiagnosticsProcess"), 3)
+                MessageOutPut(GetXMLMessage("DiagnosticsProcess"), MsgLvl.err_fatal)
                 End
             End If
 
@@ -64,7 +64,7 @@ Namespace My
                 m_xmlItemsFileName = IO.Path.Combine(mLanguages, "Itemes.XML")
                 m_xmlComboboxFileName = IO.Path.Combine(mLanguages, "ComboboxGroup.XML")
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, MsgLvl.err_fatal)
             End Try
         End Sub
         Private Sub SetXMLMessage()
@@ -80,7 +80,7 @@ Namespace My
                     Next
                 End If
             Catch ex As Exception
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, MsgLvl.err_fatal)
             End Try
         End Sub
 
@@ -117,7 +117,7 @@ Namespace My
                 End If
             Catch ex As Exception
                 ' A file that does not parse ends the program, as a missing one does.
-                MessageOutPut(ex.Message, 3)
+                MessageOutPut(ex.Message, MsgLvl.err_fatal)
                 End
             End Try
         End Sub
