@@ -474,7 +474,7 @@ Public Class ModBusComm
             crc16 = &HFFFFUS
 
             For x = 0 To UBound(byteBuf)
-                crc16 = crc16 Xor CType(byteBuf(x), UShort)
+                crc16 = crc16 Xor byteBuf(x)
                 For ii = 0 To 7
                     AH = crc16 And &H1
 
@@ -523,7 +523,7 @@ Public Class ModBusComm
             crc16 = &HFFFFUS
 
             For x = 0 To UBound(byteBuf)
-                crc16 = crc16 Xor CType(byteBuf(x), UShort)
+                crc16 = crc16 Xor byteBuf(x)
                 For ii = 0 To 7
                     AH = crc16 And &H1US
 

@@ -474,7 +474,7 @@ Partial Public Class mainForm
     Private Sub ToolStripMenuItemCompare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItemComparePXF.Click
 
         Try
-            If (MessageBox.Show(GetXMLMessage(CStr("CompareConfirmMessage")), Me.Text, MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes) Then
+            If (MessageBox.Show(GetXMLMessage("CompareConfirmMessage"), Me.Text, MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes) Then
                 Exit Sub
             End If
 
@@ -619,17 +619,17 @@ Partial Public Class mainForm
         Dim result As Windows.Forms.DialogResult
         Dim msgConfirm As String
 
-        strHead = GetXMLMessage(CStr("XModeRadioButton1")) '"Head"
-        sFront = GetXMLMessage(CStr("XModeRadioButton2")) '"Front"
-        strPass = InputBox(GetXMLMessage(CStr("OptionInputPassword")), GetXMLMessage(CStr("OptionPasswordTitle")))
+        strHead = GetXMLMessage("XModeRadioButton1") '"Head"
+        sFront = GetXMLMessage("XModeRadioButton2") '"Front"
+        strPass = InputBox(GetXMLMessage("OptionInputPassword"), GetXMLMessage("OptionPasswordTitle"))
         ' The password is checked before any connection is made, so a wrong or empty entry never
         ' touches the port.
         If (strPass.Equals("")) Then
-            MessageOutPut(GetXMLMessage(CStr("PasswordIsEmptyOrCanceled")), MsgLvl.err_fatal)
+            MessageOutPut(GetXMLMessage("PasswordIsEmptyOrCanceled"), MsgLvl.err_fatal)
             Exit Sub
         End If
         If (strPass.Equals("PASSWORD_PLACEHOLDER") = False) Then
-            MessageOutPut(GetXMLMessage(CStr("PasswordIsMismatch")), MsgLvl.err_fatal)
+            MessageOutPut(GetXMLMessage("PasswordIsMismatch"), MsgLvl.err_fatal)
             Exit Sub
         End If
         Try
@@ -706,9 +706,9 @@ stepOn1:
         Try
             Dim strMSG As String
             If (mFlag = 1) Then
-                strMSG = GetXMLMessage(CStr("PXRConfirmMessage"))
+                strMSG = GetXMLMessage("PXRConfirmMessage")
             Else
-                strMSG = GetXMLMessage(CStr("PXGConfirmMessage"))
+                strMSG = GetXMLMessage("PXGConfirmMessage")
             End If
 
             If (MessageBox.Show(strMSG, Me.Text, MessageBoxButtons.YesNo) <> Windows.Forms.DialogResult.Yes) Then
@@ -761,7 +761,7 @@ stepOn1:
                         ' The filter also offers all files, so the extension is checked again
                         ' after the dialog. The test is that the name contains the extension.
                         If (.FileName.ToLower.Contains(strPXRPXGFileExt) = False) Then
-                            MessageOutPut(GetXMLMessage(CStr("extMessage")), 10)
+                            MessageOutPut(GetXMLMessage("extMessage"), 10)
                             Exit Sub
                         End If
 
@@ -789,10 +789,10 @@ stepOn1:
                         SetGridInitValue()
                         GridValueCompare()
                         If (mFlag = 1) Then
-                            strMSG = GetXMLMessage(CStr("pxrMessage"))
+                            strMSG = GetXMLMessage("pxrMessage")
 
                         Else
-                            strMSG = GetXMLMessage(CStr("pxgMessage"))
+                            strMSG = GetXMLMessage("pxgMessage")
                         End If
                         MessageOutPut(strMSG, 10)
                     Catch ex As Exception

@@ -45,7 +45,6 @@ Partial Public Class mainForm
             Me.ToolStripMenuItemCList.Font = m_newFont
             Me.ReportToolStripMenuItem.Font = m_newFont
             Me.ToolStripMenuItemReportOut.Font = m_newFont
-            Me.OptionsToolStripMenuItem.Font = m_newFont
             Me.ToolStripMenuItemLanguage.Font = m_newFont
             Me.ToolStripMenuItemModeOption.Font = m_newFont
             Me.HelpToolStripMenuItem.Font = m_newFont
@@ -70,9 +69,7 @@ Partial Public Class mainForm
             Me.StatusStripError.Font = m_newFont
             Me.ReciveToolStripStatusLabel.Font = m_newFont
             Me.SendToolStripStatusLabel.Font = m_newFont
-            Me.StatusStripError.Font = m_newFont
             Me.StatusStripErrorLabel.Font = m_newFont
-            Me.StatusStripUpdate.Font = m_newFont
             Me.StatusStripUpdateLabel.Font = m_newFont
             Me.Icon = My.Resources.PXFLoader
         Catch ex As Exception

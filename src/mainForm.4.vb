@@ -247,7 +247,7 @@ Partial Public Class mainForm
               .Item("Value", i).ReadOnly = True
             Else
               strAttr = m_dataTable.Rows(row).Item("AttrString").ToString
-              row_attr = strAttr.Split(CType(",", Char))
+              row_attr = strAttr.Split(","c)
               If row_attr(0).Equals("btn") Then
                 'button属性なら、Button属性のCellを作る
                 Dim newCellBtn As New DataGridViewButtonCell
@@ -276,7 +276,7 @@ Partial Public Class mainForm
                   ' converts to 0 and takes row 0's list.
                   objHashPCValue = CType(m_AbbrNameHashtable.Item(row_attr(1)), Long)
                   strAttr = m_dataTable.Rows(CInt(objHashPCValue)).Item("AttrString").ToString
-                  row_attr = strAttr.Split(CType(",", Char))
+                  row_attr = strAttr.Split(","c)
                 End If
                 Dim RowMax As Integer = row_attr.Length
                 newCell.Items.AddRange(CType(row_attr, Object()))
@@ -333,29 +333,29 @@ Partial Public Class mainForm
 
       Next
       '以下 row毎の定数を準備
-      ROW_PVT = CInt(CType(m_AbbrNameHashtable.Item("PVt"), Long))
+      ROW_PVT = CInt(m_AbbrNameHashtable.Item("PVt"))
       ' Each of these lookups needs the abbreviation to be present. A missing key converts
       ' Nothing to 0, so the constant points at row 0 instead of failing.
-      ROW_PVF = CInt(CType(m_AbbrNameHashtable.Item("PVF"), Long))
-      ROW_PVB = CInt(CType(m_AbbrNameHashtable.Item("PVb"), Long))
-      ROW_PVD = CInt(CType(m_AbbrNameHashtable.Item("PVd"), Long))
-      ROW_PVU = CInt(CType(m_AbbrNameHashtable.Item("PVU"), Long))
-      ROW_SVL = CInt(CType(m_AbbrNameHashtable.Item("SVL"), Long))
-      ROW_SVH = CInt(CType(m_AbbrNameHashtable.Item("SVH"), Long))
+      ROW_PVF = CInt(m_AbbrNameHashtable.Item("PVF"))
+      ROW_PVB = CInt(m_AbbrNameHashtable.Item("PVb"))
+      ROW_PVD = CInt(m_AbbrNameHashtable.Item("PVd"))
+      ROW_PVU = CInt(m_AbbrNameHashtable.Item("PVU"))
+      ROW_SVL = CInt(m_AbbrNameHashtable.Item("SVL"))
+      ROW_SVH = CInt(m_AbbrNameHashtable.Item("SVH"))
 
-      ROW_A1TP = CInt(CType(m_AbbrNameHashtable.Item("A1tP"), Long))
-      ROW_A2TP = CInt(CType(m_AbbrNameHashtable.Item("A2tP"), Long))
-      ROW_A3TP = CInt(CType(m_AbbrNameHashtable.Item("A3tP"), Long))
-      ROW_A4TP = CInt(CType(m_AbbrNameHashtable.Item("A4tP"), Long))
-      ROW_A5TP = CInt(CType(m_AbbrNameHashtable.Item("A5tP"), Long))
-      ROW_A6TP = CInt(CType(m_AbbrNameHashtable.Item("A6tP"), Long))
+      ROW_A1TP = CInt(m_AbbrNameHashtable.Item("A1tP"))
+      ROW_A2TP = CInt(m_AbbrNameHashtable.Item("A2tP"))
+      ROW_A3TP = CInt(m_AbbrNameHashtable.Item("A3tP"))
+      ROW_A4TP = CInt(m_AbbrNameHashtable.Item("A4tP"))
+      ROW_A5TP = CInt(m_AbbrNameHashtable.Item("A5tP"))
+      ROW_A6TP = CInt(m_AbbrNameHashtable.Item("A6tP"))
       If m_PXRMode Then
-        ROW_P = CInt(CType(m_AbbrNameHashtable.Item("P"), Long))
-        ROW_CTRL = CInt(CType(m_AbbrNameHashtable.Item("CtRL"), Long))
+        ROW_P = CInt(m_AbbrNameHashtable.Item("P"))
+        ROW_CTRL = CInt(m_AbbrNameHashtable.Item("CtRL"))
       Else
-        ROW_TC1 = CInt(CType(m_AbbrNameHashtable.Item("tC1"), Long))
-        ROW_TC2 = CInt(CType(m_AbbrNameHashtable.Item("tC2"), Long))
-        ROW_TCUS = CInt(CType(m_AbbrNameHashtable.Item("tCUS"), Long))
+        ROW_TC1 = CInt(m_AbbrNameHashtable.Item("tC1"))
+        ROW_TC2 = CInt(m_AbbrNameHashtable.Item("tC2"))
+        ROW_TCUS = CInt(m_AbbrNameHashtable.Item("tCUS"))
       End If
 
       '以下 起動時初期設定

@@ -416,7 +416,7 @@ Partial Public Class mainForm
                         If m_dataTable.Rows(i)("Formula") = 10 Then
                             .Item("Value").Value = m_tParameter.ChangeToBinary(m_dataTable.Rows(i)("PCValue"), 4)
                         ElseIf m_dataTable.Rows(i)("Formula") = 11 Then
-                            .Item("Value").Value = CStr(Format(m_dataTable.Rows(i)("PCValue"), "X4"))
+                            .Item("Value").Value = Format(m_dataTable.Rows(i)("PCValue"), "X4")
                         ElseIf m_dataTable.Rows(i)("Formula") = 12 Then
                             ' Formula 12 shows the character whose code is the raw value, for
                             ' example 65 shows "A".
@@ -474,12 +474,12 @@ Partial Public Class mainForm
                             m_tParameter.PCValue = m_tParameter.Min
                             m_tParameter.Value = m_tParameter.FormulaToValue()
                             .Item("InpMin") = m_tParameter.FormatValue()
-                            BBB = m_tParameter.FormatValue().ToString
+                            BBB = m_tParameter.FormatValue()
 
                             m_tParameter.PCValue = m_tParameter.Max
                             m_tParameter.Value = m_tParameter.FormulaToValue
                             .Item("InpMax") = m_tParameter.FormatValue()
-                            ZCFlag = m_tParameter.FormatValue().ToString
+                            ZCFlag = m_tParameter.FormatValue()
                         ' For formulas not listed here, BBB, ZCFlag, InpMin and InpMax are not
                         ' reassigned, so the range text keeps whatever the previous row left.
                         ElseIf .Item("Formula") = 8 Then
@@ -495,8 +495,8 @@ Partial Public Class mainForm
                         ElseIf .Item("Formula") = 11 Then '11:16進
                             .Item("InpMin") = .Item("Min")
                             .Item("InpMax") = .Item("Max")
-                            BBB = CStr(Format(.Item("Min"), "X4"))
-                            ZCFlag = CStr(Format(.Item("Max"), "X4"))
+                            BBB = Format(.Item("Min"), "X4")
+                            ZCFlag = Format(.Item("Max"), "X4")
                         End If
                     End With
 

@@ -697,7 +697,7 @@ Exit1:
         Try
             Dim FVI As FileVersionInfo = FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
             Dim Ver As String = FVI.FileVersion
-            Me.Text = GetXMLMessage("FormTitle") & "  Ver:" & Ver.ToString.Substring(0, Ver.ToString.Length - 2)
+            Me.Text = GetXMLMessage("FormTitle") & "  Ver:" & Ver.Substring(0, Ver.Length - 2)
             CommunicationResult.Text = ""
 
             'ToolTip

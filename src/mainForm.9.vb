@@ -610,7 +610,7 @@ Partial Public Class mainForm
             ' Stores the new value in the table and shows it as four upper-case hex digits, so 251
             ' becomes "00FB". This is the text that the Formula 11 path in GridValueCompare parses
             ' back.
-            DataGridView1.Rows(iRow).Cells("Value").Value = Format(m_dataTable.Rows(iRow).Item("PCValue"), "X4").ToString
+            DataGridView1.Rows(iRow).Cells("Value").Value = Format(m_dataTable.Rows(iRow).Item("PCValue"), "X4")
         Catch ex As Exception
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try

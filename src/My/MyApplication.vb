@@ -21,7 +21,7 @@ Namespace My
 
             Dim versionInfo As Diagnostics.FileVersionInfo = Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly().Location)
             Dim tempVer As String = versionInfo.FileVersion
-            CONSTVER = CONSTVER & tempVer.ToString.Substring(0, tempVer.ToString.Length - 2)
+            CONSTVER = CONSTVER & tempVer.Substring(0, tempVer.Length - 2)
             m_newFont = My.Settings.Font
             m_Language = My.Settings.Language
             m_prtNewFont = My.Settings.prtFont
