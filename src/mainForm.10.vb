@@ -615,7 +615,6 @@ Partial Public Class mainForm
         Dim strHead As String
         Dim sFront As String
         Dim strPass As String
-        Dim HDirection As Boolean
         Dim result As Windows.Forms.DialogResult
         Dim msgConfirm As String
 
@@ -822,7 +821,6 @@ stepOn1:
     Private Sub PXRPXGData_Convert(ByVal abbrName As String, ByVal dValue As Double)
 
         Dim rvalue As Boolean = True
-        Dim dout As Double
         Dim irow As Integer
         Dim lout As Long
 
@@ -850,15 +848,9 @@ stepOn1:
 
                 ' The conversion uses the PVB, PVD and PVF already in the table, so those rows
                 ' must be imported before the rows that depend on them.
-                lout = m_dataTable.Rows(ROW_PVB).Item("PCValue")
-                m_tParameter.Pvb = lout
-
-
-                lout = m_dataTable.Rows(ROW_PVD).Item("PCValue")
-                m_tParameter.Pvd = lout
-
-                lout = m_dataTable.Rows(ROW_PVF).Item("PCValue")
-                m_tParameter.Pvf = lout
+                m_tParameter.Pvb = m_dataTable.Rows(ROW_PVB).Item("PCValue")
+                m_tParameter.Pvd = m_dataTable.Rows(ROW_PVD).Item("PCValue")
+                m_tParameter.Pvf = m_dataTable.Rows(ROW_PVF).Item("PCValue")
 
                 With m_dataTable.Rows(irow)
                     m_tParameter.AbbrName = .Item("AbbrName")
@@ -870,7 +862,7 @@ stepOn1:
                     m_tParameter.FloatPoint = .Item("FloatPoint")
                 End With
 
-                dout = m_tParameter.FormulaRound()
+                m_tParameter.FormulaRound()
                 rvalue = True
                 Try
                     ' A conversion failure clears rvalue, and the row keeps the value set above.

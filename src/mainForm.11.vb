@@ -91,9 +91,6 @@ Partial Public Class mainForm
                 If PVd > mPxtNo Then
                     mPVd = mPxtNo
                 End If
-                If PVd > mPxtNo Then
-                    mPVd = mPxtNo
-                End If
             End If
             ' PVd is written before PVt, and both go to the grid, not back to the hashtable.
             m_dataTable.Rows.Item(ROW_PVD).Item("PCValue") = mPVd

@@ -126,7 +126,6 @@ Partial Public Class mainForm
     Dim tmp As String = ""
     Try
       Dim row As Integer
-      Dim i As Integer
       Dim newCellC As DataGridViewCheckBoxCell
       Dim strAttr As String
       Dim row_attr As String()
@@ -207,22 +206,21 @@ Partial Public Class mainForm
       ' Creating all rows up front keeps grid row i aligned with data row i.
       DataGridView1.RowCount = m_dataTable.Rows.Count
       For row = 0 To m_dataTable.Rows.Count - 1
-        i = row
         With DataGridView1
           ' Only rows whose dP is not "-" get a Mask check box; the rest keep a locked text
           ' cell.
           If Not m_dataTable.Rows(row).Item("dP").Equals("-") Then
             newCellC = New DataGridViewCheckBoxCell
-            .Item("Mask", i) = newCellC
+            .Item("Mask", row) = newCellC
           Else
-            .Item("Mask", i).ReadOnly = True
+            .Item("Mask", row).ReadOnly = True
           End If
           If Not m_PXRMode Then
-            .Item("AbbrName", i).Value = m_dataTable.Rows(row).Item("AbbrName")
+            .Item("AbbrName", row).Value = m_dataTable.Rows(row).Item("AbbrName")
           Else
-            .Item("AbbrName", i).Value = m_dataTable.Rows(row).Item("DispName")
+            .Item("AbbrName", row).Value = m_dataTable.Rows(row).Item("DispName")
           End If
-          .Item("Name", i).Value = m_dataTable.Rows(row).Item("Name")
+          .Item("Name", row).Value = m_dataTable.Rows(row).Item("Name")
           '計算式の中にアドレス項目が記述されている物は、hashtableに登録する。
           '計算する時にはその値を排除して計算する。
           'その値が変化しても、計算結果をいじらない。但し、計算式が優先
@@ -235,16 +233,16 @@ Partial Public Class mainForm
                    Or m_dataTable.Rows(row).Item("PCValue") = 999999L)
 
           If print Then
-            .Item("Value", i).Value = "-"
-            .Item("Value", i).Style.ForeColor = m_CharColor(0)
-            .Item("Value", i).Style.BackColor = m_BKColor(0)
-            .Item("Value", i).ReadOnly = True
+            .Item("Value", row).Value = "-"
+            .Item("Value", row).Style.ForeColor = m_CharColor(0)
+            .Item("Value", row).Style.BackColor = m_BKColor(0)
+            .Item("Value", row).ReadOnly = True
           ElseIf Not m_dataTable.Rows(row).Item("AttrString").ToString.Equals("") Then
             If m_dataTable.Rows(row).Item("PCValue") = 999999L Then
               '更新フラグのセルは使用しない様無効設定人する
-              .Item("Value", i).Value = "-"
-              .Item("Value", i).Style.ForeColor = m_CharColor(0)
-              .Item("Value", i).ReadOnly = True
+              .Item("Value", row).Value = "-"
+              .Item("Value", row).Style.ForeColor = m_CharColor(0)
+              .Item("Value", row).ReadOnly = True
             Else
               strAttr = m_dataTable.Rows(row).Item("AttrString").ToString
               row_attr = strAttr.Split(","c)
@@ -259,10 +257,10 @@ Partial Public Class mainForm
                 'XMLデフォルトイメージへのLink番号を保持 g_btnXMLTb2
                 newCellBtn.Tag = row_attr(1)
                 ''Value列へButtonをセットする
-                .Item("Value", i) = newCellBtn
+                .Item("Value", row) = newCellBtn
                 'Value列に今の値を入れる
                 '縮小フラグの場合表示する名前は縮小状態時のNO デフォルト画像は0番
-                .Item("Value", i).Value = getXMLComboItem(CInt(row_attr(1)), m_dataTable.Rows(row).Item("PCValue"))
+                .Item("Value", row).Value = getXMLComboItem(CInt(row_attr(1)), m_dataTable.Rows(row).Item("PCValue"))
               Else
                 'Info_data属性なら、Info_data属性のCellを作る
                 Dim newCell As New DataGridViewComboBoxCell
@@ -281,20 +279,20 @@ Partial Public Class mainForm
                 Dim RowMax As Integer = row_attr.Length
                 newCell.Items.AddRange(CType(row_attr, Object()))
                 '二次元配列より該当Listの項目を抽出だが、配列から直接ではAddされない(Type違い)
-                .Item("Value", i) = newCell
+                .Item("Value", row) = newCell
                 'Tableの値を今の値roption_attr(1)=に置き換える
                 objHashPCValue = CInt(m_dataTable.Rows(row).Item("PCValue"))
                 ' PCValue is the item index. Example: AttrString "Off,On,Auto" gives three
                 ' items; PCValue 2 shows "Auto", while PCValue 5 falls back to "Off".
                 If objHashPCValue < RowMax Then
-                  .Item("Value", i).Value = newCell.Items.Item(CInt(objHashPCValue))
+                  .Item("Value", row).Value = newCell.Items.Item(CInt(objHashPCValue))
                 Else
-                  .Item("Value", i).Value = newCell.Items.Item(0)
+                  .Item("Value", row).Value = newCell.Items.Item(0)
                 End If
               End If
             End If
           Else
-            .Item("Value", i).Value = m_dataTable.Rows(row).Item("Value")
+            .Item("Value", row).Value = m_dataTable.Rows(row).Item("Value")
             '数値や「-」表示として表示する
           End If
 

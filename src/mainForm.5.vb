@@ -5,8 +5,7 @@ Partial Public Class mainForm
     Private Sub DataGridView1_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
         Dim tgrid As DataGridView = CType(sender, DataGridView)
         Dim ErrMsg As String
-        Dim mAdder As Long
-        Dim dwork As Double
+        Dim mPCValue As Long
         Dim DataCheckFlag As Boolean
         Dim mSetRowIndex As Integer
 
@@ -75,12 +74,9 @@ Partial Public Class mainForm
                         Exit Sub
                     End If
 
-                    mAdder = m_dataTable.Rows(ROW_PVB)("PCValue")
-                    m_tParameter.Pvb = mAdder
-                    mAdder = m_dataTable.Rows(ROW_PVD)("PCValue")
-                    m_tParameter.Pvd = mAdder
-                    mAdder = m_dataTable.Rows(ROW_PVF)("PCValue")
-                    m_tParameter.Pvf = mAdder
+                    m_tParameter.Pvb = m_dataTable.Rows(ROW_PVB)("PCValue")
+                    m_tParameter.Pvd = m_dataTable.Rows(ROW_PVD)("PCValue")
+                    m_tParameter.Pvf = m_dataTable.Rows(ROW_PVF)("PCValue")
                     With m_dataTable.Rows(e.RowIndex)
                         m_tParameter.AbbrName = .Item("AbbrName")
                         m_tParameter.Max = .Item("Max")
@@ -91,11 +87,11 @@ Partial Public Class mainForm
                         m_tParameter.FloatPoint = .Item("FloatPoint")
                     End With
 
-                    dwork = m_tParameter.FormulaRound()
+                    Call m_tParameter.FormulaRound()
 
                     DataCheckFlag = True
                     Try
-                        DataCheckFlag = m_tParameter.FormulaToPCValue(mAdder)
+                        DataCheckFlag = m_tParameter.FormulaToPCValue(mPCValue)
                     Catch ex As Exception
                         DataCheckFlag = False
                     End Try
@@ -300,15 +296,9 @@ Partial Public Class mainForm
         Dim AAA As String
 
         Try
-            Dim mAdder As Long
-            mAdder = m_dataTable.Rows(ROW_PVB)("PCValue")
-            m_tParameter.Pvb = mAdder
-
-            mAdder = m_dataTable.Rows(ROW_PVD)("PCValue")
-            m_tParameter.Pvd = mAdder
-
-            mAdder = m_dataTable.Rows(ROW_PVF)("PCValue")
-            m_tParameter.Pvf = mAdder
+            m_tParameter.Pvb = m_dataTable.Rows(ROW_PVB)("PCValue")
+            m_tParameter.Pvd = m_dataTable.Rows(ROW_PVD)("PCValue")
+            m_tParameter.Pvf = m_dataTable.Rows(ROW_PVF)("PCValue")
 
             AAA = ""
 

@@ -22,12 +22,9 @@ Partial Public Class mainForm
         Dim RowNum As Integer
 
         Dim sr As StreamReader
-        Dim sw As StreamWriter
 
         Dim splitChr() As String
         Dim splitW() As String
-
-        Dim i As Long
 
 
         Try
@@ -115,7 +112,6 @@ Partial Public Class mainForm
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
 
-Exit1:
         Return ret
 
     End Function
@@ -126,7 +122,6 @@ Exit1:
     ''' </summary>
     Private Sub SaveCsv(ByVal fName As String)
         Dim strBuff As String = ""
-        Dim strVal As String = ""
 
         Dim sw As StreamWriter
         Dim i As Integer
@@ -476,10 +471,8 @@ Exit1:
         Dim j As Long
         Dim retOK As Boolean
 
-        Dim mxAdress As Long
         Dim cntSendWord As Long
         Dim flgStartSendWorld As Boolean
-        Dim rowNo As Integer
         Dim flgReMode As Nullable(Of Boolean)
         Dim flgPXRMode As Boolean
         Dim si As Long

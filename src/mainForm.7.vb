@@ -745,7 +745,6 @@ Partial Public Class mainForm
         Dim mRowPvB As Integer
         Dim mRowCount As Integer
         Dim mStrBuff As String
-        Dim mPvdOldComboValue As String
 
         Try
 
@@ -801,7 +800,6 @@ Partial Public Class mainForm
 
 
                         mComboBoxCell = DataGridView1.Rows(mRowPvD).Cells("Value")
-                        mPvdOldComboValue = mComboBoxCell.Value
                         ' The cell value is cleared before the item list is replaced. A combo cell
                         ' whose value is not among its items raises a DataError.
                         DataGridView1.Rows(mRowPvD).Cells.Item("Value").Value = Nothing
@@ -882,7 +880,6 @@ Partial Public Class mainForm
                     With m_dataTable.Rows(mRowPvD)
 
                         mComboBoxCell = DataGridView1.Rows(mRowPvD).Cells("Value")
-                        mPvdOldComboValue = mComboBoxCell.Value
                         DataGridView1.Rows(mRowPvD).Cells.Item("Value").Value = Nothing
 
                         mComboBoxCell.Items.Clear()

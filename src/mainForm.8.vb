@@ -12,7 +12,6 @@ Partial Public Class mainForm
         Dim mCell As DataGridViewComboBoxCell
         Dim mInt As Integer
         Dim mCount As Integer
-        Dim mOldText As String
         ' Indexed as (PvU, PvT, field). PvU must be 0 or 1 and PvT 0 to 22; any other value throws
         ' IndexOutOfRange, which the Catch reports. Field 2 is the highest Pvd option index
         ' offered. Field 3 is both the power of ten applied to Min/Max and the Pvd option selected
@@ -80,10 +79,9 @@ Partial Public Class mainForm
             ' must also exist.
             If mRowPvT >= gridRowCount Or mRowPvU >= gridRowCount Then Exit Sub
 
-            Dim dt = m_dataTable
-            Dim mPvTValue As Long = dt.Rows(mRowPvT).Item("PCValue")
-            Dim mPvUValue As Long = dt.Rows(mRowPvU).Item("PCValue")
-            Dim mPvdValue As Long = dt.Rows(mRowPvD).Item("PCValue")
+            Dim mPvTValue As Long = m_dataTable.Rows(mRowPvT).Item("PCValue")
+            Dim mPvUValue As Long = m_dataTable.Rows(mRowPvU).Item("PCValue")
+            Dim mPvdValue As Long = m_dataTable.Rows(mRowPvD).Item("PCValue")
 
             Select Case mFlag
                 Case 1
@@ -110,7 +108,6 @@ Partial Public Class mainForm
                     End If
                     With m_dataTable.Rows(mRowPvD)
                         mCell = DataGridView1.Rows(mRowPvD).Cells("Value")
-                        mOldText = mCell.Value
                         ' The value is cleared before the items so the combo cell does not keep a
                         ' value missing from its list while the list is rebuilt.
                         DataGridView1.Rows(mRowPvD).Cells("Value").Value = Nothing
@@ -175,7 +172,6 @@ Partial Public Class mainForm
                 Case 3
                     With m_dataTable.Rows(mRowPvD)
                         mCell = DataGridView1.Rows(mRowPvD).Cells("Value")
-                        mOldText = mCell.Value
                         DataGridView1.Rows(mRowPvD).Cells("Value").Value = Nothing
                         mCell.Items.Clear()
                         Dim tOption As String = m_dataTable.Rows(mRowPvD).Item("AttrString").ToString
