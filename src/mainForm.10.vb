@@ -18,8 +18,8 @@ Partial Public Class mainForm
         Try
 
             If (TypeOf e.Control Is DataGridViewComboBoxEditingControl) Then
-                Dim tab As DataGridView = DirectCast(sender, DataGridView)
-                If (tab.CurrentCell.OwningColumn.Name = "ComboBox") Then
+                Dim dgv As DataGridView = DirectCast(sender, DataGridView)
+                If (dgv.CurrentCell.OwningColumn.Name = "ComboBox") Then
                     'コンボボックスであれば、DropDownスタイルにする
                     Dim comboBox As DataGridViewComboBoxEditingControl = DirectCast(e.Control, DataGridViewComboBoxEditingControl)
                     ' DropDown style lets the user type a value that is not in the list.
@@ -270,38 +270,38 @@ Partial Public Class mainForm
                 InputCheck = -1
                 Exit Function
             End If
-            Dim mj As Long
+            Dim mPairPCValue As Long
 
             If irow = ROW_PVF Then
-                mj = m_dataTable.Rows(ROW_PVB).Item("PCValue")
+                mPairPCValue = m_dataTable.Rows(ROW_PVB).Item("PCValue")
                 ' PVF must stay above PVB. For example, PVB 0 lets PVF take 1 to 10000, and PVF
                 ' 20000 is rejected by the span check below.
-                If (mPCValue <= mj) Then
+                If (mPCValue <= mPairPCValue) Then
                     InputCheck = -2
                 End If
-                If Math.Abs(mPCValue - mj) > 10000 Then
+                If Math.Abs(mPCValue - mPairPCValue) > 10000 Then
                     InputCheck = -2
                 End If
             End If
             If irow = ROW_PVB Then
-                mj = m_dataTable.Rows(ROW_PVF).Item("PCValue")
-                If (mPCValue >= mj) Then
+                mPairPCValue = m_dataTable.Rows(ROW_PVF).Item("PCValue")
+                If (mPCValue >= mPairPCValue) Then
                     InputCheck = -2
                 End If
-                If Math.Abs(mPCValue - mj) > 10000 Then
+                If Math.Abs(mPCValue - mPairPCValue) > 10000 Then
                     InputCheck = -2
                 End If
             End If
             If irow = ROW_SVH Then
-                mj = m_dataTable.Rows(ROW_SVL).Item("PCValue")
-                If (mPCValue <= mj) Then
+                mPairPCValue = m_dataTable.Rows(ROW_SVL).Item("PCValue")
+                If (mPCValue <= mPairPCValue) Then
                     InputCheck = -3
                 End If
 
             End If
             If irow = ROW_SVL Then
-                mj = m_dataTable.Rows(ROW_SVH).Item("PCValue")
-                If (mPCValue >= mj) Then
+                mPairPCValue = m_dataTable.Rows(ROW_SVH).Item("PCValue")
+                If (mPCValue >= mPairPCValue) Then
                     InputCheck = -3
                 End If
 
@@ -431,11 +431,11 @@ Partial Public Class mainForm
         Try
 
 
-            Dim fStationSelcet As System.Windows.Forms.Form
-            fStationSelcet = New StationSelect()
+            Dim fStationSelect As System.Windows.Forms.Form
+            fStationSelect = New StationSelect()
 
-            fStationSelcet.ShowDialog()
-            fStationSelcet.Dispose()
+            fStationSelect.ShowDialog()
+            fStationSelect.Dispose()
 
             ' An empty selection after the dialog falls back to station 1.
             If (SelectStationItem.Equals("")) Then
@@ -701,7 +701,7 @@ stepOn1:
 
 
     End Sub
-    Private Sub PXRPXGIMport(ByVal mFlag As Integer)
+    Private Sub PXRPXGImport(ByVal mFlag As Integer)
         Try
             Dim strMSG As String
             If (mFlag = 1) Then
@@ -811,11 +811,11 @@ stepOn1:
     End Sub
    
     Private Sub PXRToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PXRToolStripMenuItem.Click
-        PXRPXGIMport(1)
+        PXRPXGImport(1)
     End Sub
 
     Private Sub PXGToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PXGToolStripMenuItem.Click
-        PXRPXGIMport(2)
+        PXRPXGImport(2)
     End Sub
 
     Private Sub PXRPXGData_Convert(ByVal abbrName As String, ByVal dValue As Double)

@@ -71,25 +71,25 @@ Partial Public Class mainForm
                 mLowNum = ArrayValue(PVt, 0)
                 mHighNum = ArrayValue(PVt, 1)
                 mPVt = mHighNum
-                For ijk As Integer = mLowNum To mHighNum
+                For mTypeNo As Integer = mLowNum To mHighNum
                     ' Picks the first new type in the range whose limits for this unit cover the
                     ' old scale, with bound 0 checked against PVb and bound 1 against PVF. If none
                     ' fits, the last type of the range stays.
-                    If PVb >= mchgValue_PXF(PVU, ijk, 0) And PVF <= mchgValue_PXF(PVU, ijk, 1) Then
-                        mPVt = ijk
+                    If PVb >= mchgValue_PXF(PVU, mTypeNo, 0) And PVF <= mchgValue_PXF(PVU, mTypeNo, 1) Then
+                        mPVt = mTypeNo
                         Exit For
                     End If
                 Next
                 ' Types 19, 44 and 45 cap PVd at 1. Every other type takes its cap from field 3 of
                 ' the table for this unit, and PVd is only ever lowered.
-                Dim mPxtNo As Integer
+                Dim mPVdMax As Integer
                 If mPVt = 19 Or mPVt = 44 Or mPVt = 45 Then
-                    mPxtNo = 1
+                    mPVdMax = 1
                 Else
-                    mPxtNo = mchgValue_PXF(PVU, mPVt, 3)
+                    mPVdMax = mchgValue_PXF(PVU, mPVt, 3)
                 End If
-                If PVd > mPxtNo Then
-                    mPVd = mPxtNo
+                If PVd > mPVdMax Then
+                    mPVd = mPVdMax
                 End If
             End If
             ' PVd is written before PVt, and both go to the grid, not back to the hashtable.
@@ -154,20 +154,20 @@ Partial Public Class mainForm
                 mLowNum = ArrayValue(PVt, 0)
                 mHighNum = ArrayValue(PVt, 1)
                 mPVt = mHighNum
-                For ijk As Integer = mLowNum To mHighNum
-                    If PVb >= mchgValue_PXF(PVU, ijk, 0) And PVF <= mchgValue_PXF(PVU, ijk, 1) Then
-                        mPVt = ijk
+                For mTypeNo As Integer = mLowNum To mHighNum
+                    If PVb >= mchgValue_PXF(PVU, mTypeNo, 0) And PVF <= mchgValue_PXF(PVU, mTypeNo, 1) Then
+                        mPVt = mTypeNo
                         Exit For
                     End If
                 Next
-                Dim mPxtNo As Integer
+                Dim mPVdMax As Integer
                 If mPVt = 19 Or mPVt = 44 Or mPVt = 45 Then
-                    mPxtNo = 1
+                    mPVdMax = 1
                 Else
-                    mPxtNo = mchgValue_PXF(PVU, mPVt, 3)
+                    mPVdMax = mchgValue_PXF(PVU, mPVt, 3)
                 End If
-                If PVd > mPxtNo Then
-                    mPVd = mPxtNo
+                If PVd > mPVdMax Then
+                    mPVd = mPVdMax
                 End If
             End If
             m_dataTable.Rows.Item(ROW_PVD).Item("PCValue") = mPVd
@@ -179,12 +179,12 @@ Partial Public Class mainForm
     End Sub
     Private Function PXRPXGToDataGrid(ByVal fName As String, ByRef m_DataChangetable As System.Data.DataTable, ByRef m_Hashtable As System.Collections.Hashtable, ByRef m_PXFHashtable As System.Collections.Hashtable, ByVal mFlag As Integer) As Boolean    'PXR、PXG用DataGridView設定
         Dim strData As String = ""
-        Dim b As Boolean
+        Dim ret As Boolean
         Dim strReader As StringReader
         Dim mVal As String = ""
         Dim ds As New DataSet
         Try
-            b = False
+            ret = False
             ' The conversion table is built from the embedded XML only on first use. Later calls
             ' reuse the caller's table, which is why it is passed ByRef.
             If m_DataChangetable.Rows.Count <= 0 Then
@@ -231,18 +231,18 @@ Partial Public Class mainForm
             Using cr As StreamReader = New StreamReader(fName, System.Text.Encoding.GetEncoding(EncodingCode))
             Do
                 strData = cr.ReadLine()
-                Dim aa As String() = Nothing
+                Dim lineFields As String() = Nothing
                 If strData Is Nothing = False Then
                     ' Quotes become spaces, which the Trim below removes; #FALSE# and #TRUE#
                     ' become 0 and 1 so they convert as numbers.
                     strData = strData.Replace(ControlChars.Quote, " "c)
                     strData = strData.Replace("#FALSE#", "0")
                     strData = strData.Replace("#TRUE#", "1")
-                    aa = strData.Split(",")
+                    lineFields = strData.Split(",")
                     ' Only "name,value" lines are kept, so a line with more commas is ignored. A
                     ' repeated name throws in Add and the whole load returns False.
-                    If aa.Length = 2 Then
-                        SavePParaHashtable.Add(aa(0).Trim, aa(1).Trim)
+                    If lineFields.Length = 2 Then
+                        SavePParaHashtable.Add(lineFields(0).Trim, lineFields(1).Trim)
                     End If
                 End If
             Loop Until strData Is Nothing
@@ -306,12 +306,12 @@ Partial Public Class mainForm
                     m_dataTable.Rows.Item(ROW_TC2).Item("PCValue") = 30
                 End If
             End If
-            b = True
+            ret = True
         Catch ex As Exception
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         Finally
         End Try
-        Return b
+        Return ret
     End Function
     Private Function PXRPXGValue(ByRef m_PXFHashtable As System.Collections.Hashtable, ByVal m_Datatable As DataTable, ByVal mRow As Integer, ByVal mValue As String) As Double
         Dim fval As Double
@@ -323,40 +323,40 @@ Partial Public Class mainForm
             fval = sval
             If mRow < m_Datatable.Rows.Count Then
                 Dim wRow As DataRow = m_Datatable.Rows(mRow)
-                Dim mIndex2 As Integer = 0
-                Dim dVal As Integer = 0
+                Dim mIndex As Integer = 0
+                Dim mFormula As Integer = 0
                 If IsDBNull(wRow("Formula")) = False Then
                     mVal = wRow.Item("Formula")
                     If mVal.Trim.Equals("") = False Then
-                        dVal = mVal
+                        mFormula = mVal
                     End If
                 End If
                 ' Outside PXR mode a non-empty AttrString is a list indexed by the old value, so
                 ' "a,b,c" with value 1 gives b. An index past the end keeps the number. Formula 7
                 ' reads AttrString as a pair instead, so it is excluded.
                 If m_PXRMode = False Then
-                    If IsDBNull(wRow("AttrString")) = False AndAlso dVal <> 7 Then
+                    If IsDBNull(wRow("AttrString")) = False AndAlso mFormula <> 7 Then
                         mVal = wRow.Item("AttrString")
                         If mVal.Trim.Equals("") = False Then
                             Dim aVal() As String = mVal.Split(",")
-                            mIndex2 = mValue
-                            If mIndex2 < aVal.Length Then
-                                fval = aVal(mIndex2)
+                            mIndex = mValue
+                            If mIndex < aVal.Length Then
+                                fval = aVal(mIndex)
                             End If
                         End If
                     End If
                 End If
                 ' The formulas test the raw value sval. When their condition does not hold, the
                 ' result of the list lookup above stays.
-                If dVal > 0 Then  'Formula
-                    If dVal = 1 Then
+                If mFormula > 0 Then  'Formula
+                    If mFormula = 1 Then
                         ' Formula 1 turns zero or a negative value into 0.1 and also sets CtRL to
                         ' 0.
                         If sval <= 0 Then
                             fval = 0.1
                             m_PXFHashtable("CtRL") = 0
                         End If
-                    ElseIf dVal = 2 Then
+                    ElseIf mFormula = 2 Then
                         ' Odd values set FLo1 to 105, and 6, 7, 10, 11, 14, 15, 18 and 19 set FLo2
                         ' to 105; otherwise each gets -5. Values outside 0 to 19 leave both
                         ' unchanged.
@@ -422,16 +422,16 @@ Partial Public Class mainForm
                                 m_PXFHashtable("FLo1") = 105
                                 m_PXFHashtable("FLo2") = 105
                         End Select
-                    ElseIf dVal = 3 Then
+                    ElseIf mFormula = 3 Then
                         ' Formula 3 adds the value as hundredths to what an earlier row already
                         ' stored under the same new name, so row order in the resource matters: a
                         ' stored 12 and a value of 34 give 12.34.
                         fval = m_PXFHashtable(wRow("PXFAbbrName")) + sval / 100.0
-                    ElseIf dVal = 4 Then
+                    ElseIf mFormula = 4 Then
                         If sval = 0 Then
                             fval = 1
                         End If
-                    ElseIf dVal = 5 Then
+                    ElseIf mFormula = 5 Then
                         ' Values 0 to 2 set SPEd to 0 and 3 to 5 set it to 1, while the result
                         ' cycles 1, 2, 0; for example, 4 gives SPEd 1 and result 2. Other values
                         ' leave SPEd unchanged.
@@ -455,11 +455,11 @@ Partial Public Class mainForm
                                 m_PXFHashtable("SPEd") = 1
                                 fval = 0
                         End Select
-                    ElseIf dVal = 6 Then
+                    ElseIf mFormula = 6 Then
                         If sval <= 0 Then
                             fval = 0.1
                         End If
-                    ElseIf dVal = 7 Then
+                    ElseIf mFormula = 7 Then
                         ' Here AttrString is "code,key". The key gets the old value for 0 to 11
                         ' and 16 to 34, a mapped one for 41 to 43, and 0 otherwise. Ranges 51 to
                         ' 56, 60 to 63 and 71 to 102 shift to 10 to 15, 20 to 23 and 170 to 201;
@@ -504,7 +504,7 @@ Partial Public Class mainForm
                                 End Select
                             End If
                         End If
-                    ElseIf dVal = 8 Then
+                    ElseIf mFormula = 8 Then
                         ' Values between -3 and 103 pass through; beyond that they snap to -5 or
                         ' 105, the same limits formula 2 uses.
                         If sval <= -3 Then
@@ -513,7 +513,7 @@ Partial Public Class mainForm
                         If sval >= 103 Then
                             fval = 105
                         End If
-                    ElseIf dVal = 9 Then
+                    ElseIf mFormula = 9 Then
                         ' Capped at 120; lower values are kept.
                         If sval >= 120 Then
                             fval = 120
@@ -568,17 +568,17 @@ Partial Public Class mainForm
         Dim mlist As String = "oU1t,oU2t,do1t,do2t,do3t,do4t,do5t,do6t,LoU1,LoU2,LEV1,LEV2,LEV3,LEV4,LEV5,LEV6,LStb,LMAN"
         CheckDo = True
         Try
-            Dim cOut As CompareInfo
-            cOut = CompareInfo.GetCompareInfo("ja-JP")
+            Dim jaCompareInfo As CompareInfo
+            jaCompareInfo = CompareInfo.GetCompareInfo("ja-JP")
             ' This is a text comparison in the ja-JP culture, ignoring case, so only version
             ' labels that sort before "F10 " are checked.
-            If cOut.Compare(VerToolStripStatusLabel.ToUpper, "F10 ", System.Globalization.CompareOptions.IgnoreCase) < 0 Then
-                For ijk As Integer = 0 To DataGridView1.RowCount - 1
-                    If TypeOf DataGridView1.Rows(ijk).Cells("Value") Is DataGridViewButtonCell Then
+            If jaCompareInfo.Compare(VerToolStripStatusLabel.ToUpper, "F10 ", System.Globalization.CompareOptions.IgnoreCase) < 0 Then
+                For iRow As Integer = 0 To DataGridView1.RowCount - 1
+                    If TypeOf DataGridView1.Rows(iRow).Cells("Value") Is DataGridViewButtonCell Then
                         ' Assumes grid rows and m_dataTable rows share indexes. A negative PCValue
                         ' does not fit a UShort, so it throws and makes the check return False.
-                        mval = m_dataTable.Rows(ijk).Item("PCValue")
-                        mabbr = DataGridView1.Rows(ijk).Cells("AbbrName").Value
+                        mval = m_dataTable.Rows(iRow).Item("PCValue")
+                        mabbr = DataGridView1.Rows(iRow).Cells("AbbrName").Value
                         If mlist.Contains(mabbr) Then
                             ' Values 110 to 115 are the functions older firmware lacks, and each
                             ' listed output using one is collected.

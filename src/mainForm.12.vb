@@ -12,7 +12,7 @@ Partial Public Class mainForm
     ''' </summary>
     Public Overloads Function GetPXRFlag(ByVal stNo As Integer) As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
         Dim sendData(128) As UShort
 
         'Old version(version< 13.x) has no PXR/non PXR mode.
@@ -23,8 +23,8 @@ Partial Public Class mainForm
         End If
 
         sendData(0) = &HF864US
-        bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-        If bOpen = False Then
+        bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+        If bResult = False Then
             Return False
         End If
 
@@ -33,8 +33,8 @@ Partial Public Class mainForm
         Try
             ' &HC063 is 49251, the register SetPXRFlag writes. Reply byte 4 is the low byte of the
             ' first register, after station, function and byte count.
-            bOpen = Me.RcvCommand(3, stNo, &HC063US, 1)
-            If bOpen Then
+            bResult = Me.RcvCommand(3, stNo, &HC063US, 1)
+            If bResult Then
                 Return (m_sendMBC.recvBufferByte(4) = 1)
             Else
                 Return False
@@ -42,8 +42,8 @@ Partial Public Class mainForm
 
         Finally
             sendData(0) = 0
-            bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-            If bOpen = False Then
+            bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+            If bResult = False Then
                 ' Assigning the function name here overrides a value already given by Return, so a
                 ' failed exit from maintenance mode makes the whole call return False.
                 GetPXRFlag = False
@@ -58,21 +58,21 @@ Partial Public Class mainForm
     ''' </summary>
     Public Function SetPXRFlag(ByVal stNo As Integer, ByVal isPXRMode As Boolean) As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
         Dim sendData(128) As UShort
 
         'Enter Mintenance Mode.
         sendData(0) = &HF864US
-        bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-        If bOpen = False Then
+        bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+        If bResult = False Then
             Return False
         End If
 
-        Try   'Take care of the protect if bOpen was throw the Exception.
+        Try   'Take care of the protect if bResult was throw the Exception.
             '1 is PXR, 0 is non-PXR.
             sendData(0) = If(isPXRMode, 1, 0)
-            bOpen = Me.SndCommand(stNo, 49251, 1, sendData)
-            If bOpen Then
+            bResult = Me.SndCommand(stNo, 49251, 1, sendData)
+            If bResult Then
                 Return True
             Else
                 Return False
@@ -80,8 +80,8 @@ Partial Public Class mainForm
         Finally
             'Leave Maintenance Mode
             sendData(0) = 0
-            bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-            If bOpen = False Then
+            bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+            If bResult = False Then
                 SetPXRFlag = False
             End If
         End Try
@@ -94,10 +94,10 @@ Partial Public Class mainForm
     ''' </summary>
     Public Overloads Function GetPXRMode(ByVal stNo As Integer) As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
 
-        bOpen = Me.RcvCommand(3, stNo, 40530, 1)     '1=non-PXR, 0=PXR.
-        If bOpen Then
+        bResult = Me.RcvCommand(3, stNo, 40530, 1)     '1=non-PXR, 0=PXR.
+        If bResult Then
             Return (m_sendMBC.recvBufferByte(4) = 0)
         Else
             Return False
@@ -110,7 +110,7 @@ Partial Public Class mainForm
     ''' </summary>
     Public Function SetPXRMode(ByVal stNo As Integer, ByVal isPXRMode As Boolean) As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
         Dim sendData(128) As UShort
         Dim readDataCachExist As UShort
         Dim readDataCtrlEnd As UShort
@@ -123,14 +123,14 @@ Partial Public Class mainForm
 
         ' Both old values are read before anything is written, so a failed read leaves the device
         ' unchanged.
-        bOpen = Me.RcvCommand(3, stNo, 40908, 1)      '03 command, 40908,save old 0: CTRL_ROW is No End
-        If bOpen Then
+        bResult = Me.RcvCommand(3, stNo, 40908, 1)      '03 command, 40908,save old 0: CTRL_ROW is No End
+        If bResult Then
             readDataCtrlEnd = m_sendMBC.recvBufferByte(4)
         Else
             Return False
         End If
-        bOpen = Me.RcvCommand(3, stNo, 40900, 1)      '03 command, 40900,save old value: CACH Exist
-        If bOpen Then
+        bResult = Me.RcvCommand(3, stNo, 40900, 1)      '03 command, 40900,save old value: CACH Exist
+        If bResult Then
             readDataCachExist = m_sendMBC.recvBufferByte(4)
         Else
             Return False
@@ -139,24 +139,24 @@ Partial Public Class mainForm
         Try
             If readDataCtrlEnd <> 1 Then                'If not Ctrl End
                 sendData(0) = 1                         '06 command, 40908,write data 1: CTRL_ROW is End
-                bOpen = Me.SndCommand(stNo, 40908, 1, sendData)
-                If bOpen = False Then
+                bResult = Me.SndCommand(stNo, 40908, 1, sendData)
+                If bResult = False Then
                     Return False
                 End If
             End If
 
             If readDataCachExist <> 0 Then              'If Existed
                 sendData(0) = 0                         '06 command, 40900,write data 0: CACH Not Exist
-                bOpen = Me.SndCommand(stNo, 40900, 1, sendData)
-                If bOpen = False Then
+                bResult = Me.SndCommand(stNo, 40900, 1, sendData)
+                If bResult = False Then
                     Return False
                 End If
             End If
 
             'Write the target mode,to avoid the CACH being Exist and CTRL_ROW being 1,Writing the PXRFLAG error
             sendData(0) = If(isPXRMode, 0, 1)               '06 command, 40530 TargetPXRMode=0 is PXR
-            bOpen = Me.SndCommand(stNo, 40530, 1, sendData)
-            If bOpen = True Then
+            bResult = Me.SndCommand(stNo, 40530, 1, sendData)
+            If bResult = True Then
                 bRtn = True
             End If
 
@@ -166,12 +166,12 @@ Partial Public Class mainForm
             ' CACH only if it was not already 0. Restore failures do not change the result.
             If Not (readDataCtrlEnd = &HF82FUS) And Not (readDataCtrlEnd = 1) Then
                 sendData(0) = readDataCtrlEnd               '06 command,write old CTRL_ROW End,40908
-                bOpen = Me.SndCommand(stNo, 40908, 1, sendData)
+                bResult = Me.SndCommand(stNo, 40908, 1, sendData)
             End If
 
             If Not (readDataCachExist = &HF82FUS) And Not (readDataCachExist = 0) Then
                 sendData(0) = readDataCachExist             '06 command,write old old CACH exist value 40900
-                bOpen = Me.SndCommand(stNo, 40900, 1, sendData)
+                bResult = Me.SndCommand(stNo, 40900, 1, sendData)
             End If
 
         End Try
@@ -187,25 +187,25 @@ Partial Public Class mainForm
     ''' </summary>
     Private Function SetAutoPXRMode() As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
         Dim StNo As Integer
 
         StNo = SelectStationItem
 
-        bOpen = Connect()
-        If bOpen = False Then
+        bResult = Connect()
+        If bResult = False Then
             Return False
         End If
 
         Try
 
             Dim versionStr As String = VerToolStripStatusLabel
-            bOpen = Me.RcvCommand(4, StNo, 30017, 4)
-            If bOpen Then
+            bResult = Me.RcvCommand(4, StNo, 30017, 4)
+            If bResult Then
                 versionStr = m_sendMBC.GetrecvStringByWord(4)
             End If
 
-            If bOpen = True Then
+            If bResult = True Then
                 m_PXRMode = GetPXRMode(StNo)
                 Return True
             Else
@@ -227,20 +227,20 @@ Partial Public Class mainForm
     ''' </summary>
     Public Function ResetPXF(ByVal stNo As Integer) As Boolean
 
-        Dim bOpen As Boolean
+        Dim bResult As Boolean
         Dim sendData(128) As UShort
 
         sendData(0) = &HF864US
-        bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-        If bOpen = False Then
+        bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+        If bResult = False Then
             Return False
         End If
 
-        Try   'Take care of the protect if bOpen was throw the Exception.
+        Try   'Take care of the protect if bResult was throw the Exception.
             'Soft reset. 
             sendData(0) = &H80
-            bOpen = Me.SndCommand(stNo, 49501, 1, sendData)     'PXFReset
-            If bOpen = True Then
+            bResult = Me.SndCommand(stNo, 49501, 1, sendData)     'PXFReset
+            If bResult = True Then
                 ' Blocks the calling thread for 6000 ms before returning.
                 Sleep(6000)
                 Return True
@@ -253,8 +253,8 @@ Partial Public Class mainForm
             ' closed, the result from the Try stands.
             If (SerialPort1.IsOpen) Then
                 sendData(0) = 0
-                bOpen = Me.SndCommand(stNo, 40525, 1, sendData)
-                If bOpen = False Then
+                bResult = Me.SndCommand(stNo, 40525, 1, sendData)
+                If bResult = False Then
                     ResetPXF = False
                 End If
             End If
@@ -276,10 +276,10 @@ Partial Public Class mainForm
             Return
         Else
             ' Exceptions from the dialog are shown as messages and not rethrown.
-            Dim ModeOptionForm As New ModeOptionForm
+            Dim frmModeOption As New ModeOptionForm
             Try
-                ModeOptionForm.ShowDialog()
-                ModeOptionForm.Dispose()
+                frmModeOption.ShowDialog()
+                frmModeOption.Dispose()
             Catch ex As Exception
                 MessageOutPut(ex.Message, MsgLvl.err_fatal)
             End Try
@@ -349,11 +349,11 @@ Partial Public Class mainForm
     End Sub
 
     ''' <summary>
-    ''' Returns mVisb unchanged unless the row's address is in F13AddrListPXF and m_Chinese is
-    ''' False, in which case the row is hidden. A row index past the end also returns mVisb.
+    ''' Returns mVisible unchanged unless the row's address is in F13AddrListPXF and m_Chinese is
+    ''' False, in which case the row is hidden. A row index past the end also returns mVisible.
     ''' </summary>
-    Public Overloads Function DataGridRowVisble(ByVal mRow As Integer, ByVal mVisb As Boolean) As Boolean
-        Dim resVisb As Boolean = mVisb
+    Public Overloads Function DataGridRowVisible(ByVal mRow As Integer, ByVal mVisible As Boolean) As Boolean
+        Dim resVisible As Boolean = mVisible
 
         If mRow <= m_dataTable.Rows.Count - 1 Then
             Dim mAddress As Long = m_dataTable.Rows(mRow).Item("Adress")
@@ -361,13 +361,13 @@ Partial Public Class mainForm
             ' Under Option Strict Off the Long address is narrowed to Integer.
             If F13AddrListPXF.Count > 0 AndAlso F13AddrListPXF.BinarySearch(mAddress) >= 0 Then
                 If m_Chinese = False Then
-                    resVisb = False
+                    resVisible = False
                 End If
 
             End If
 
         End If
 
-        Return resVisb
+        Return resVisible
     End Function
 End Class

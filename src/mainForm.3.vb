@@ -115,7 +115,7 @@ Partial Public Class mainForm
                     ToolStripMenuItemBR38400.Checked = True
                     ToolStripMenuItemBR115k.Checked = False
             End Select
-            ' Parity codes 0 none, 1 odd and 2 even match what Form1_FormClosed writes.
+            ' Parity codes 0 none, 1 odd and 2 even match what mainForm_FormClosed writes.
             Select Case My.Settings.Parity
                 Case 2
                     ToolStripMenuItemPTNone.Checked = False
@@ -152,7 +152,7 @@ Partial Public Class mainForm
             e.Cancel = True
         End If
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub mainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Set while the form is being built. It is cleared only when loading finishes without
             ' an exception.
@@ -266,7 +266,7 @@ Partial Public Class mainForm
             MessageOutPut(ex.Message, MsgLvl.err_fatal)
         End Try
     End Sub
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub mainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
             With My.Settings
                 ' Settings are saved only once the grid columns exist, because the widths below

@@ -225,14 +225,14 @@ Partial Public Class mainForm
           '計算する時にはその値を排除して計算する。
           'その値が変化しても、計算結果をいじらない。但し、計算式が優先
           '計算式に関与している物は、Mask項目に何らかのマークをつける
-          Dim print As Boolean
+          Dim mNoValue As Boolean
           ' Or evaluates all three tests. Address 99999 marks a parameter with no address;
           ' either sentinel, or ReadOnly = 1, shows "-" and locks the cell.
-          print = (m_dataTable.Rows(row).Item("ReadOnly") = 1 _
+          mNoValue = (m_dataTable.Rows(row).Item("ReadOnly") = 1 _
                    Or m_dataTable.Rows(row).Item("Adress") = 99999L _
                    Or m_dataTable.Rows(row).Item("PCValue") = 999999L)
 
-          If print Then
+          If mNoValue Then
             .Item("Value", row).Value = "-"
             .Item("Value", row).Style.ForeColor = m_CharColor(0)
             .Item("Value", row).Style.BackColor = m_BKColor(0)
@@ -454,8 +454,8 @@ Partial Public Class mainForm
                 End If
             End Select
           End With
-          ' DataGridRowVisble has the last word on each row, whichever filter chose it.
-          rcd = DataGridRowVisble(i, rcd)
+          ' DataGridRowVisible has the last word on each row, whichever filter chose it.
+          rcd = DataGridRowVisible(i, rcd)
           DataGridView1.Rows(i).Visible = rcd
           If Not selectFstIndex And rcd Then
             selectLine = i
@@ -483,7 +483,7 @@ Partial Public Class mainForm
             End If
           End With
 
-          rcd = DataGridRowVisble(i, rcd)
+          rcd = DataGridRowVisible(i, rcd)
           DataGridView1.Rows(i).Visible = rcd
           If Not selectFstIndex And rcd Then
             selectLine = i

@@ -291,16 +291,16 @@ Partial Public Class mainForm
         Dim MMax As Double
         Dim MMin As Double
         Dim mRange As String
-        Dim BBB As String = ""
-        Dim ZCFlag As String = ""
-        Dim AAA As String
+        Dim mRangeMin As String = ""
+        Dim mRangeMax As String = ""
+        Dim mUnit As String
 
         Try
             m_tParameter.Pvb = m_dataTable.Rows(ROW_PVB)("PCValue")
             m_tParameter.Pvd = m_dataTable.Rows(ROW_PVD)("PCValue")
             m_tParameter.Pvf = m_dataTable.Rows(ROW_PVF)("PCValue")
 
-            AAA = ""
+            mUnit = ""
 
             '計算式
             m_tParameter.AbbrName = "PVb"
@@ -421,39 +421,39 @@ Partial Public Class mainForm
                             ' When a row's unit names the row itself, the unit column repeats the
                             ' row's own displayed value.
                             If m_dataTable.Rows(i)("Unit").Equals(m_dataTable.Rows(i)("AbbrName")) Then
-                                AAA = DataGridView1.Rows(i).Cells("Value").Value
+                                mUnit = DataGridView1.Rows(i).Cells("Value").Value
                             Else
-                                Call GetUnitNameByAbbrName(m_dataTable.Rows(i)("Unit"), AAA)
+                                Call GetUnitNameByAbbrName(m_dataTable.Rows(i)("Unit"), mUnit)
                             End If
                         Else
-                            AAA = m_dataTable.Rows(i)("Unit")
+                            mUnit = m_dataTable.Rows(i)("Unit")
                             ' A unit starting with "*" names another row whose raw value chooses
                             ' the unit. A name missing from the table gives CInt(Nothing) = 0,
                             ' which is row 0. Names other than tiMU and REMR keep the "*" text as
                             ' the unit.
-                            If AAA.StartsWith("*") Then
-                                Dim UnitChar As String = AAA.TrimStart("*")
+                            If mUnit.StartsWith("*") Then
+                                Dim UnitChar As String = mUnit.TrimStart("*")
                                 Dim BaseRow As Integer = CInt(m_AbbrNameHashtable(UnitChar))
                                 Dim PCVal As Object = m_dataTable.Rows(BaseRow)("PCValue")
                                 If UnitChar.Equals("tiMU") Then
                                     'tiMU	-1=m,0=h
                                     If PCVal = 0 Then
-                                        AAA = "h"
+                                        mUnit = "h"
                                     Else
-                                        AAA = "m"
+                                        mUnit = "m"
                                     End If
                                 ElseIf UnitChar.Equals("REMR") Then
                                     'REMR 0=V (0～ 3) 1=mA(4～7)
                                     If PCVal < 4 Then
-                                        AAA = "V"
+                                        mUnit = "V"
                                     Else
-                                        AAA = "mA"
+                                        mUnit = "mA"
                                     End If
                                 End If
                             End If
                         End If
                     Else
-                        AAA = ""
+                        mUnit = ""
                     End If
 
                     With m_dataTable.Rows(i)
@@ -464,42 +464,42 @@ Partial Public Class mainForm
                             m_tParameter.PCValue = m_tParameter.Min
                             m_tParameter.Value = m_tParameter.FormulaToValue()
                             .Item("InpMin") = m_tParameter.FormatValue()
-                            BBB = m_tParameter.FormatValue()
+                            mRangeMin = m_tParameter.FormatValue()
 
                             m_tParameter.PCValue = m_tParameter.Max
                             m_tParameter.Value = m_tParameter.FormulaToValue
                             .Item("InpMax") = m_tParameter.FormatValue()
-                            ZCFlag = m_tParameter.FormatValue()
-                        ' For formulas not listed here, BBB, ZCFlag, InpMin and InpMax are not
+                            mRangeMax = m_tParameter.FormatValue()
+                        ' For formulas not listed here, mRangeMin, mRangeMax, InpMin and InpMax are not
                         ' reassigned, so the range text keeps whatever the previous row left.
                         ElseIf .Item("Formula") = 8 Then
                             .Item("InpMin") = 0.0
                             .Item("InpMax") = 99.59
-                            BBB = .Item("InpMin").ToString
-                            ZCFlag = .Item("InpMax").ToString
+                            mRangeMin = .Item("InpMin").ToString
+                            mRangeMax = .Item("InpMax").ToString
                         ElseIf .Item("Formula") = 10 Then
                             .Item("InpMin") = .Item("Min")
                             .Item("InpMax") = .Item("Max")
-                            BBB = m_tParameter.ChangeToBinary(.Item("Min"), 4)
-                            ZCFlag = m_tParameter.ChangeToBinary(.Item("Max"), 4)
+                            mRangeMin = m_tParameter.ChangeToBinary(.Item("Min"), 4)
+                            mRangeMax = m_tParameter.ChangeToBinary(.Item("Max"), 4)
                         ElseIf .Item("Formula") = 11 Then '11:16進
                             .Item("InpMin") = .Item("Min")
                             .Item("InpMax") = .Item("Max")
-                            BBB = Format(.Item("Min"), "X4")
-                            ZCFlag = Format(.Item("Max"), "X4")
+                            mRangeMin = Format(.Item("Min"), "X4")
+                            mRangeMax = Format(.Item("Max"), "X4")
                         End If
                     End With
 
                     ' For example, Min 0, Max 255, formula 11 and an empty unit give "0000～00FF "
                     ' with a trailing space.
-                    mRange = BBB & "～" & ZCFlag & " " & AAA
+                    mRange = mRangeMin & "～" & mRangeMax & " " & mUnit
 
 
                     'Unit
                     If m_dataTable.Rows(i)("Adress") = 99999 Then
                         DataGridView1.Rows(i).Cells("Unit").Value = ""
                     Else
-                        DataGridView1.Rows(i).Cells("Unit").Value = AAA
+                        DataGridView1.Rows(i).Cells("Unit").Value = mUnit
                     End If
 
                     ' Read-only rows show no range.

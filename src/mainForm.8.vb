@@ -288,8 +288,8 @@ Partial Public Class mainForm
     ''' <param name="mFlag">要顯示訊息=1;不顯示=0</param>
     Public Function CheckItem(ByVal mFlag As Integer)
         Dim i As Integer
-        Dim tVSDAbb As String = ""
-        Dim tbVSDVSP As String = ""
+        Dim tErrorAbbrNames As String = ""
+        Dim tAbbrName As String = ""
         CheckItem = True
 
         Try
@@ -297,21 +297,21 @@ Partial Public Class mainForm
                 ' A cell drawn in m_CharColor(CharColor.CharColorError) marks an invalid value; the check relies on that
                 ' colour alone.
                 If DataGridView1.Rows(i).Cells("Value").Style.ForeColor = m_CharColor(CharColor.CharColorError) Then
-                    tbVSDVSP = CStr(DataGridView1.Rows(i).Cells("AbbrName").Value)
-                    If tVSDAbb.Equals("") Then
-                        tVSDAbb = tbVSDVSP + ", "
+                    tAbbrName = CStr(DataGridView1.Rows(i).Cells("AbbrName").Value)
+                    If tErrorAbbrNames.Equals("") Then
+                        tErrorAbbrNames = tAbbrName + ", "
                     Else
-                        tVSDAbb = tVSDAbb + tbVSDVSP + ", "
+                        tErrorAbbrNames = tErrorAbbrNames + tAbbrName + ", "
                     End If
                 End If
             Next
-            tVSDAbb = tVSDAbb.TrimEnd(New Char() {" ", ","})
-            If Not tVSDAbb.Equals("") Then
+            tErrorAbbrNames = tErrorAbbrNames.TrimEnd(New Char() {" ", ","})
+            If Not tErrorAbbrNames.Equals("") Then
                 CheckItem = False
                 If mFlag = 1 Then
-                    tVSDAbb = GetXMLMessage("errorInput4") + vbCrLf + vbCrLf + tVSDAbb
-                    tVSDAbb = tVSDAbb + vbCrLf + vbCrLf + GetXMLMessage("errorMessage1") + vbCrLf + vbCrLf
-                    MsgBox(tVSDAbb, vbCritical + vbOKOnly, Me.Text)
+                    tErrorAbbrNames = GetXMLMessage("errorInput4") + vbCrLf + vbCrLf + tErrorAbbrNames
+                    tErrorAbbrNames = tErrorAbbrNames + vbCrLf + vbCrLf + GetXMLMessage("errorMessage1") + vbCrLf + vbCrLf
+                    MsgBox(tErrorAbbrNames, vbCritical + vbOKOnly, Me.Text)
                 End If
             End If
             Exit Function

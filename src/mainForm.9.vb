@@ -136,13 +136,13 @@ Partial Public Class mainForm
     ''' <remarks></remarks>
     Private Function BGColorChange(ByVal mItem As String) As Boolean
         ' The match is exact and case-sensitive, and only these six abbreviation names qualify.
-        Dim sandrColorItemAbbrName() As String = {"A1oP", "A2oP", "CTrL", "ALM1", "ALM2", "dSPC"}
+        Dim colorItemAbbrNames() As String = {"A1oP", "A2oP", "CTrL", "ALM1", "ALM2", "dSPC"}
         Dim iIndex As Integer
 
         BGColorChange = False
 
-        For iIndex = 0 To sandrColorItemAbbrName.Length - 1
-            If sandrColorItemAbbrName(iIndex).Equals(mItem) Then
+        For iIndex = 0 To colorItemAbbrNames.Length - 1
+            If colorItemAbbrNames(iIndex).Equals(mItem) Then
                 BGColorChange = True
                 Exit For
             End If
@@ -504,14 +504,14 @@ Partial Public Class mainForm
     ''' <remarks></remarks>
     Private Sub MaskCellDoubleClick(ByVal i As Integer, ByVal dgv As System.Windows.Forms.DataGridView)
         Dim tDatarow As DataRow
-        Dim objCmbCell As DataGridViewCheckBoxCell
+        Dim objCheckCell As DataGridViewCheckBoxCell
         Dim bValue As Boolean
         Try
             tDatarow = m_dataTable.Rows(i)
             ' Rows whose dP is "-" have no mask bit and ignore double-clicks.
             If Not tDatarow.Item("dP").Equals("-") Then
-                objCmbCell = dgv.Rows(i).Cells("Mask")
-                If objCmbCell.Value = True Then
+                objCheckCell = dgv.Rows(i).Cells("Mask")
+                If objCheckCell.Value = True Then
                     bValue = True
                 Else
                     bValue = False
@@ -622,7 +622,7 @@ Partial Public Class mainForm
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub setMask()
-        Dim objCmbCell As DataGridViewCheckBoxCell
+        Dim objCheckCell As DataGridViewCheckBoxCell
         Dim iRow As Integer
         Dim bValue As Boolean
 
@@ -638,8 +638,8 @@ Partial Public Class mainForm
                         End With
 
 
-                        objCmbCell = .Item("Mask")
-                        objCmbCell.Value = bValue
+                        objCheckCell = .Item("Mask")
+                        objCheckCell.Value = bValue
                     End If
                 End With
 
@@ -666,7 +666,7 @@ Partial Public Class mainForm
         Dim dSVLValue As Double
         Dim strInfo As String = ""
         Dim strArray As String()
-        Dim AttrString As Object
+        Dim objAbbrName As Object
 
 
         Try
@@ -697,11 +697,11 @@ Partial Public Class mainForm
                             .Item("InpMin") = dSVLValue
                             .Item("InpMax") = dSVHValue
                             If .Item("PCValue") < lSVLMin Or .Item("PCValue") > lSVHMax Then
-                                AttrString = DataGridView1.Rows(iRow).Cells("AbbrName").Value
+                                objAbbrName = DataGridView1.Rows(iRow).Cells("AbbrName").Value
                                 If strInfo.Equals("") Then
-                                    strInfo = AttrString + ", "
+                                    strInfo = objAbbrName + ", "
                                 Else
-                                    strInfo = strInfo + AttrString + ", "
+                                    strInfo = strInfo + objAbbrName + ", "
                                 End If
                             End If
                         End If
