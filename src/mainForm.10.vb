@@ -1,15 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports System
-Imports System.IO
 Imports System.IO.Ports
-
-Imports Microsoft.VisualBasic.FileIO.FileSystem
-
-
-Imports System.Data.SqlClient
-Imports Microsoft.Win32
 
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

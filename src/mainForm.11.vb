@@ -1,8 +1,5 @@
 Imports System.IO
-Imports System.Data.Sql
-Imports System.Data.SqlClient
 Imports System.Globalization
-Imports System.Text
 
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

@@ -1,12 +1,6 @@
-Imports System
 Imports System.IO.Ports
-Imports System.Runtime.InteropServices
 Imports System.Xml
-Imports System.ComponentModel.ByteConverter
-
-Imports System.Windows.Forms
 Imports System.IO
-
 
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

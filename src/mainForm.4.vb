@@ -1,7 +1,4 @@
-Imports System.Security.Permissions
-Imports System.Drawing.Drawing2D
 Imports System.IO
-Imports System.Data.OleDb
 Partial Public Class mainForm
   Inherits System.Windows.Forms.Form
 #Region " Windows Form デザイナで生成されたコード "

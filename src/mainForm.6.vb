@@ -1,7 +1,5 @@
 Imports System.IO
-Imports System.IO.Ports
 Imports System.Text
-Imports System.Runtime.InteropServices
 
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

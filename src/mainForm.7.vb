@@ -9,7 +9,6 @@ Partial Public Class mainForm
     Private Sub DownLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DownLoadToolStripMenuItem.Click, DownLoad.Click
 
         Dim rtnflag As Boolean
-        Dim RecvSendWordValue(Others.RECVSENDWORD_MAX) As UShort
 
         Try
             ' VB evaluates this as (Show(...) = Yes) = False, so any answer other than Yes exits.

@@ -1,6 +1,4 @@
-Imports System.Data.OleDb
 Imports PXFLoader.Others
-Imports PXFLoader.ExtendedControls
 
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

@@ -1,5 +1,3 @@
-Imports System.Threading
-Imports System.Drawing.Printing
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form

@@ -1,11 +1,5 @@
-Imports System.Configuration
-Imports System.Windows.Forms
-Imports System.Data.Odbc
-Imports System.IO.Ports
 Imports System.Xml
 Imports System.IO
-Imports System.Data.SqlClient
-Imports System.Drawing.Printing
 
 Namespace My
 
