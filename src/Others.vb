@@ -19,7 +19,7 @@ Public Module Others
     Public m_AccessMode As Integer = 0
     Public SelectStationItem As String = "1"
     ''' <summary>Firmware version read by VerSerial, for example "F13 ".</summary>
-    Public VerToolStripStatusLabel As String = ""
+    Public FirmwareVersion As String = ""
 
     Public RECVSENDWORD_MAX As Integer = 60
     ''' <summary>1 adds the register address to communication error messages.</summary>

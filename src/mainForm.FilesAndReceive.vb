@@ -470,7 +470,7 @@ Partial Public Class mainForm
         Dim retOK As Boolean
 
         Dim cntSendWord As Long
-        Dim flgStartSendWorld As Boolean
+        Dim flgStartSendWord As Boolean
         Dim flgReMode As Nullable(Of Boolean)
         Dim flgPXRMode As Boolean
         Dim si As Long
@@ -506,7 +506,7 @@ Partial Public Class mainForm
             cntSendWord = 0
             i = m_minAdress
 
-            flgStartSendWorld = False
+            flgStartSendWord = False
 
             ProgressBarInit()
 
@@ -522,8 +522,8 @@ Partial Public Class mainForm
                     i = i + 1
                 Else
                     If Not m_AdressHashtable(i) Is Nothing And cntSendWord < RECVSENDWORD_MAX And Not IsF13Address(i) Then
-                        If flgStartSendWorld = False Then
-                            flgStartSendWorld = True
+                        If flgStartSendWord = False Then
+                            flgStartSendWord = True
                             si = i
                             cntSendWord = 1
                         Else
@@ -569,7 +569,7 @@ Partial Public Class mainForm
                         End If
                         ' i is not advanced after a send. The address that closed the block is
                         ' examined again and either starts the next block or is skipped.
-                        flgStartSendWorld = False
+                        flgStartSendWord = False
                         cntSendWord = 0
                     End If
                 End If

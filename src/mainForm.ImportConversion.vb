@@ -569,7 +569,7 @@ Partial Public Class mainForm
             jaCompareInfo = CompareInfo.GetCompareInfo("ja-JP")
             ' This is a text comparison in the ja-JP culture, ignoring case, so only version
             ' labels that sort before "F10 " are checked.
-            If jaCompareInfo.Compare(VerToolStripStatusLabel.ToUpper, "F10 ", System.Globalization.CompareOptions.IgnoreCase) < 0 Then
+            If jaCompareInfo.Compare(FirmwareVersion.ToUpper, "F10 ", System.Globalization.CompareOptions.IgnoreCase) < 0 Then
                 For iRow As Integer = 0 To DataGridView1.RowCount - 1
                     If TypeOf DataGridView1.Rows(iRow).Cells("Value") Is DataGridViewButtonCell Then
                         ' Assumes grid rows and m_dataTable rows share indexes. A negative PCValue
@@ -606,7 +606,7 @@ Partial Public Class mainForm
     End Function
     Private Function IsF13Address(ByVal addr As Integer) As Boolean
         ' Uses an invariant comparison, unlike CheckDo. PXR mode never reports an F13 address.
-        If Not m_PXRMode AndAlso String.Compare(VerToolStripStatusLabel, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0 Then
+        If Not m_PXRMode AndAlso String.Compare(FirmwareVersion, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0 Then
             ' BinarySearch needs the list sorted ascending.
             If F13AddrListPXF.Count > 0 AndAlso F13AddrListPXF.BinarySearch(addr) >= 0 Then Return True
         End If

@@ -14,7 +14,7 @@ Partial Public Class mainForm
         Dim sendData(128) As UShort
 
         'Old version(version< 13.x) has no PXR/non PXR mode.
-        If String.Compare(Others.VerToolStripStatusLabel, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0 Then
+        If String.Compare(Others.FirmwareVersion, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0 Then
             ' Label text that sorts below "F13 " (ignoring case) returns False without any bus
             ' traffic.
             Return False
@@ -197,7 +197,7 @@ Partial Public Class mainForm
 
         Try
 
-            Dim versionStr As String = VerToolStripStatusLabel
+            Dim versionStr As String = FirmwareVersion
             bResult = Me.RcvCommand(4, StNo, 30017, 4)
             If bResult Then
                 versionStr = m_sendMBC.GetrecvStringByWord(4)

@@ -491,13 +491,13 @@ Partial Public Class mainForm
             ' &H758B (30091).
             pass = RcvCommand(4, stNo, &H7541, 4) '// Rev = Reg04(30018)
             If pass Then
-                VerToolStripStatusLabel = m_sendMBC.GetrecvStringByWord(4)
+                FirmwareVersion = m_sendMBC.GetrecvStringByWord(4)
             Else
                 Return False
             End If
 
             '//Check Version
-            If m_PXRMode AndAlso (String.Compare(VerToolStripStatusLabel, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0) Then
+            If m_PXRMode AndAlso (String.Compare(FirmwareVersion, "F13 ", StringComparison.InvariantCultureIgnoreCase) < 0) Then
                 MessageOutPut(GetXMLMessage("PXRMoedIsNotSupported"), MsgLvl.err_fatal)
                 Return False
             End If
@@ -567,14 +567,14 @@ do_logic:
     ''' <summary>
     ''' This is the non-interactive variant. It always rejects a mode mismatch regardless of
     ''' m_AccessMode and never offers a switch. It reports the reason through errorText and does not
-    ''' update VerToolStripStatusLabel.
+    ''' update FirmwareVersion.
     ''' </summary>
     Function VerSerial2(ByVal stNo As Integer, ByRef errorText As String) As Boolean
         Dim pass As Boolean
 
         Try
             VerSerial2 = False
-            Dim VerStr As String = VerToolStripStatusLabel
+            Dim VerStr As String = FirmwareVersion
 
             pass = RcvCommand(4, stNo, &H7541, 4) '// Rev = Reg04(30018)
             If pass Then

@@ -370,7 +370,7 @@ Partial Public Class mainForm
         Dim sendWord(128) As UShort  'upload write max 60 words sending data
 
         SndData = False
-        Dim mGrid As Long
+        Dim mGridValue As Long
         Dim bkPXRFlag As Nullable(Of Boolean)
         Try
             If (SerialPort1.IsOpen = False) Then
@@ -455,50 +455,50 @@ Partial Public Class mainForm
                 End If
             End If
 
-            Dim maxdtCnt As Long
-            Dim maxdtBuff As Long
+            Dim mSendCount As Long
+            Dim mSendAdress As Long
             Dim mWordAdress As UShort
             Dim Res As Boolean = True
-            maxdtCnt = 0
-            maxdtBuff = m_sendminAdress
+            mSendCount = 0
+            mSendAdress = m_sendminAdress
             ' Groups consecutive addresses found in m_AdressHashtable into one function 10 frame.
             ' A frame ends at a gap, at 40908, at RECVSENDWORD_MAX words, or past m_maxAdress.
             ' With a limit of 60 and addresses 40001 to 40130 all present, frames of 60, 60 and 10
             ' words are sent.
-            Do While maxdtBuff <= m_maxAdress
+            Do While mSendAdress <= m_maxAdress
                 ' An F13 address is skipped once the frame before it is sent, so that the
                 ' addresses after it start a frame of their own.
-                If (IsF13Address(maxdtBuff) = True And maxdtCnt = 0) Then
-                    maxdtBuff = maxdtBuff + 1
+                If (IsF13Address(mSendAdress) = True And mSendCount = 0) Then
+                    mSendAdress = mSendAdress + 1
                     Continue Do
                 End If
                 ' 40908 is left out here because it is written on its own after all data.
-                If (Not (m_AdressHashtable.Item(maxdtBuff) Is Nothing) And maxdtCnt < RECVSENDWORD_MAX And maxdtBuff <> 40908 And Not IsF13Address(maxdtBuff)) Then
-                    If (maxdtCnt = 0) Then
-                        maxdtCnt = 1
-                        mWordAdress = maxdtBuff
+                If (Not (m_AdressHashtable.Item(mSendAdress) Is Nothing) And mSendCount < RECVSENDWORD_MAX And mSendAdress <> 40908 And Not IsF13Address(mSendAdress)) Then
+                    If (mSendCount = 0) Then
+                        mSendCount = 1
+                        mWordAdress = mSendAdress
                     Else
-                        maxdtCnt = maxdtCnt + 1
+                        mSendCount = mSendCount + 1
                     End If
-                    Call GetGridValueByAdress(maxdtBuff, mGrid)
-                    sendWord(maxdtCnt - 1) = mGrid
-                    maxdtBuff = maxdtBuff + 1
-                    If maxdtBuff <= m_maxAdress Then
+                    Call GetGridValueByAdress(mSendAdress, mGridValue)
+                    sendWord(mSendCount - 1) = mGridValue
+                    mSendAdress = mSendAdress + 1
+                    If mSendAdress <= m_maxAdress Then
                         Continue Do
                     End If
                 End If
-                ' When a run ends on a gap, maxdtBuff is not advanced before sending, so that
+                ' When a run ends on a gap, mSendAdress is not advanced before sending, so that
                 ' address is examined again with a fresh count.
-                If (maxdtCnt <= 0) Then
-                    maxdtBuff = maxdtBuff + 1
+                If (mSendCount <= 0) Then
+                    mSendAdress = mSendAdress + 1
                     Continue Do
                 End If
                 If (pBool = True) Then
-                    Call SetProgressBar(maxdtBuff, 1)
+                    Call SetProgressBar(mSendAdress, 1)
                 End If
 
                 Call m_sendMBC.Init()
-                Call m_sendMBC.createFunctionCode10(CUShort(stNo), mWordAdress, CUShort(maxdtCnt), sendWord)
+                Call m_sendMBC.createFunctionCode10(CUShort(stNo), mWordAdress, CUShort(mSendCount), sendWord)
                 mRet = RcvSendRetry(2)
 
                 If (mRet = False) Then
@@ -507,7 +507,7 @@ Partial Public Class mainForm
                     ' below.
                     Exit Do
                 End If
-                maxdtCnt = 0
+                mSendCount = 0
             Loop
 
             'Change PXG/PXR mode

@@ -25,7 +25,7 @@ Namespace My
             m_Chinese = m_Language.Equals("Chinese")
             ' The language folder is looked up relative to the current directory. An unknown
             ' language falls back to English and saves that choice.
-            If Not Directory.Exists("" & m_Language) Then
+            If Not Directory.Exists(m_Language) Then
                 m_Language = "English"
                 m_Chinese = False
                 My.Settings.Language = "English"

@@ -161,13 +161,13 @@ Public Class OfflineJobTests
         Assert.Contains("A1-H", Seen.Last())
         EditValue("A1tP", CStr(CType(Grid("Value", RowOf("A1tP")), DataGridViewComboBoxCell).Items(1)))
         Others.m_dataTable.Rows(RowOf("do1t"))("PCValue") = 110
-        Others.VerToolStripStatusLabel = "F09 "
+        Others.FirmwareVersion = "F09 "
         Try
             AnswerAll(DialogResult.Yes)
             AnswerAll(DialogResult.OK)
             m_form.SaveToolStripMenuItem.PerformClick()
         Finally
-            Others.VerToolStripStatusLabel = ""
+            Others.FirmwareVersion = ""
         End Try
         Assert.False(IO.File.Exists(file))
         Assert.Contains(Msg("f9Message1"), Seen.Last())
