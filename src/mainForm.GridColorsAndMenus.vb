@@ -1,5 +1,3 @@
-Imports PXFLoader.Others
-
 Partial Public Class mainForm
     Inherits System.Windows.Forms.Form
 
