@@ -814,7 +814,7 @@ stepOn1:
 
         Dim rvalue As Boolean = True
         Dim irow As Integer
-        Dim lout As Long
+        Dim mPCValue As Long
 
         m_DataCheckFlag = False
         Try
@@ -858,7 +858,7 @@ stepOn1:
                 rvalue = True
                 Try
                     ' A conversion failure clears rvalue, and the row keeps the value set above.
-                    rvalue = m_tParameter.FormulaToPCValue(lout)
+                    rvalue = m_tParameter.FormulaToPCValue(mPCValue)
 
 
                 Catch ex As Exception
