@@ -3,7 +3,9 @@
  * System.IO.Ports.SerialPort open a pseudo-terminal (the controller stand-in's pty) as if it
  * were a serial line. SerialPort.Open sets DTR/RTS with modem-line ioctls (TIOCMGET, TIOCMSET,
  * TIOCMBIS, TIOCMBIC) that a pty refuses with ENOTTY/EINVAL; for those requests on a pty this
- * library keeps the line state itself and reports success. Every other call goes to libc.
+ * library keeps the line state itself and reports success. A pty has no parity bit: the kernel
+ * drops PARENB, and libc's tcsetattr then reports EINVAL although the settings went in; on a pty
+ * that EINVAL counts as success. Every other call and result, and every real device, is libc's.
  *
  * Build: gcc -shared -fPIC -o stubs/ptyfix.so stubs/ptyfix.c -ldl
  * Use:   LD_PRELOAD=$PWD/stubs/ptyfix.so mono PXFLoader.exe
@@ -15,6 +17,7 @@
 #include <sys/ioctl.h>
 #include <sys/stat.h>
 #include <sys/sysmacros.h>
+#include <termios.h>
 
 static int lines = TIOCM_DTR | TIOCM_RTS | TIOCM_CTS | TIOCM_DSR | TIOCM_CD;
 
@@ -47,5 +50,18 @@ int ioctl(int fd, unsigned long request, ...)
     case TIOCMBIS: lines |= *(int *)arg; return 0;
     case TIOCMBIC: lines &= ~*(int *)arg; return 0;
     }
+    return rc;
+}
+
+int tcsetattr(int fd, int action, const struct termios *t)
+{
+    static int (*real_tcsetattr)(int, int, const struct termios *);
+    int rc;
+
+    if (!real_tcsetattr)
+        real_tcsetattr = (int (*)(int, int, const struct termios *))dlsym(RTLD_NEXT, "tcsetattr");
+    rc = real_tcsetattr(fd, action, t);
+    if (rc == -1 && errno == EINVAL && is_pty(fd))
+        return 0;
     return rc;
 }

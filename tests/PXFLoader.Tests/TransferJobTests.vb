@@ -107,6 +107,16 @@ Public Class TransferJobTests
         Assert.Empty(Differences())
         Assert.Equal("LOT-STUB-0001".PadRight(20), m_form.PILCToolStripStatusLabel.Text)
         Assert.Equal("STUB000001", m_form.SerNoToolStripStatusLabel.Text)
+        ' With 9600 and Even parity two uploads in a row read too; then the defaults are put back.
+        m_form.ToolStripMenuItemBR9600.PerformClick()
+        m_form.ToolStripMenuItemPTEven.PerformClick()
+        For i = 1 To 2
+            AnswerAll(DialogResult.Yes)
+            AnswerAll(DialogResult.OK)
+            Run(m_form.UpLoadToolStripMenuItem, "UpLoadConfirmMessage", "uploadMessage")
+        Next
+        m_form.ToolStripMenuItemBR38400.PerformClick()
+        m_form.ToolStripMenuItemPTNone.PerformClick()
     End Sub
 
     <Fact>
